@@ -1,5 +1,7 @@
 using System.Runtime.InteropServices;
 using System;
+using System.Globalization;
+using System.IO;
 
 namespace HelperWrapper
 {
@@ -831,6 +833,100 @@ namespace HelperWrapper
         _burnRename = value;
       }
     }
+
+		/// <summary>
+		/// Writes every setting and the added paths to IniFileName, in the sections that the
+		/// command-line tool reads with -s. The tool appends its own [CmdLine] and [ArcNames]
+		/// sections to the same file.
+		/// </summary>
+		public void SaveINIFile()
+		{
+			using (StreamWriter ini = new StreamWriter(_iniFileName, false))
+			{
+				ini.WriteLine("[Archive]");
+				WriteKey(ini, "WizardType", _archiveWizardType);
+				WriteKey(ini, "KeepArchive", _archiveKeepArchive);
+				ini.WriteLine("[ArchiveInfo]");
+				WriteKey(ini, "Name", _archiveInfoName);
+				WriteKey(ini, "Encrypt", _archiveInfoEncrypt);
+				WriteKey(ini, "Password", _archiveInfoPassword);
+				WriteKey(ini, "Format", _archiveInfoFormat);
+				WriteKey(ini, "OneArchivePerItem", _archiveInfoOneArchivePerItem);
+				WriteKey(ini, "Timestamp", _archiveInfoTimestamp);
+				WriteKey(ini, "SegmentSize", _archiveInfoSegmentSize);
+				ini.WriteLine("[Format]");
+				WriteKey(ini, "MakeIndex", _formatMakeIndex);
+				ini.WriteLine("[FolderFilter]");
+				WriteKey(ini, "FolderFilterState", _folderFilterFolderFilterState);
+				WriteKey(ini, "Mask", _folderFilterMask);
+				WriteKey(ini, "ByDate", _folderFilterByDate);
+				WriteKey(ini, "DateType", _folderFilterDateType);
+				WriteKey(ini, "DateStart", _folderFilterDateStart.ToString("s", CultureInfo.InvariantCulture));
+				WriteKey(ini, "DateEnd", _folderFilterDateEnd.ToString("s", CultureInfo.InvariantCulture));
+				WriteKey(ini, "Since", _folderFilterSince);
+				WriteKey(ini, "AddArchived", _folderFilterAddArchived);
+				WriteKey(ini, "ResetArchived", _folderFilterResetArchived);
+				WriteKey(ini, "SystemAndHidden", _folderFilterSystemAndHidden);
+				ini.WriteLine("[Sitx]");
+				WriteKey(ini, "CompressionMethod", _sitxCompressionMethod);
+				WriteKey(ini, "CompressionLevel", _sitxCompressionLevel);
+				WriteKey(ini, "CompressionMemory", _sitxCompressionMemory);
+				WriteKey(ini, "EncryptionMethod", _sitxEncryptionMethod);
+				WriteKey(ini, "UseOptimizers", _sitxUseOptimizers);
+				WriteKey(ini, "UseBlockMode", _sitxUseBlockMode);
+				WriteKey(ini, "RedundancyLevel", _sitxRedundancyLevel);
+				WriteKey(ini, "TextEncoding", _sitxTextEncoding);
+				WriteKey(ini, "EmbedJPGThumbnails", _sitxEmbedJPGThumbnails);
+				WriteKey(ini, "ZipRecompression", _sitxZipRecompression);
+				ini.WriteLine("[Zip]");
+				WriteKey(ini, "CompressionMethod", _zipCompressionMethod);
+				WriteKey(ini, "CompressionLevel", _zipCompressionLevel);
+				WriteKey(ini, "EncryptionMethod", _zipEncryptionMethod);
+				ini.WriteLine("[BZip]");
+				WriteKey(ini, "CompressionLevel", _bZipCompressionLevel);
+				ini.WriteLine("[GZip]");
+				WriteKey(ini, "CompressionLevel", _gZipCompressionLevel);
+				ini.WriteLine("[AppOptions]");
+				WriteKey(ini, "UseEncryption", _appOptionsUseEncryption);
+				WriteKey(ini, "DeleteSrc", _appOptionsDeleteSrc);
+				WriteKey(ini, "CompressOrig", _appOptionsCompressOrig);
+				WriteKey(ini, "CompressArcs", _appOptionsCompressArcs);
+				WriteKey(ini, "ForkHandling", _appOptionsForkHandling);
+				WriteKey(ini, "AddConflictMethod", _appOptionsAddConflictMethod);
+				WriteKey(ini, "AddMergeContents", _appOptionsAddMergeContents);
+				WriteKey(ini, "CompressFolderMethod", _appOptionsCompressFolderMethod);
+				WriteKey(ini, "DefaultCompressFolder", _appOptionsDefaultCompressFolder);
+				ini.WriteLine("[FTP]");
+				WriteKey(ini, "FTPProfile", _fTPProfile);
+				WriteKey(ini, "AddMD5FileToFTP", _addMD5FileToFTP);
+				ini.WriteLine("[Burn]");
+				WriteKey(ini, "DeviceLetter", _burnDeviceLetter == '\0' ? "" : _burnDeviceLetter.ToString());
+				WriteKey(ini, "SafeSpeed", _burnSafeSpeed);
+				WriteKey(ini, "Label", _burnLabel);
+				WriteKey(ini, "Appendable", _burnAppendable);
+				WriteKey(ini, "PreEraseRW", _burnPreEraseRW);
+				WriteKey(ini, "Rename", _burnRename);
+				// Only the added paths are written, in the order they were added.
+				ini.WriteLine("[Files]");
+				WriteKey(ini, "Count", iniFilesCount);
+				for (int i = 0; i < iniFilesCount; i++)
+				{
+					WriteKey(ini, "File" + (i + 1), iniFilesArray.GetValue(i));
+				}
+			}
+		}
+
+		/// <summary>
+		/// Writes one key; a flag is written as 1 or 0 and a missing value as an empty string.
+		/// </summary>
+		private static void WriteKey(StreamWriter ini, String key, object value)
+		{
+			if (value is bool)
+			{
+				value = (bool)value ? 1 : 0;
+			}
+			ini.WriteLine("{0}={1}", key, value);
+		}
 
 		// IDisposable implementation
 

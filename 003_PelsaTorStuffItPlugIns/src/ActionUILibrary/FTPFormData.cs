@@ -1,7 +1,6 @@
 using PelsaTor.StuffItPlugIns.DataStructures;
 using PelsaTor.StuffItPlugIns.ActionUILibrary.Configuration;
 using HelperWrapper;
-using StuffIt;
 
 
 

@@ -5,9 +5,7 @@ using System.IO;
 using System.Windows.Forms;
 using System.Runtime.InteropServices;
 using PelsaTor.StuffItPlugIns;
-using PelsaTor.StuffItPlugIns.Interfaces;
 using PelsaTor.StuffItPlugIns.ActionUILibrary.Forms;
-using PelsaTor.StuffItPlugIns.ActionUILibrary.Delegates;
 
 
 namespace PelsaTor.StuffItPlugIns.ActionUILibrary

@@ -1,0 +1,66 @@
+using System;
+using System.IO;
+using System.Windows.Forms;
+using Microsoft.Win32;
+using OfficeStandIn;
+
+namespace ActionUILibraryTests
+{
+    /// <summary>
+    /// What the tests share: one Word stand-in for the process (the library keeps the first
+    /// application object it is given), the install path pointing at the built command-line tool,
+    /// and a driver for the modal windows that the library opens.
+    /// </summary>
+    internal static class TestHost
+    {
+        public static readonly OfficeApplication Word = new OfficeApplication("Word");
+
+        static TestHost()
+        {
+            using (RegistryKey key = Registry.CurrentUser.CreateSubKey(@"Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options"))
+            {
+                key.SetValue("Install Path", AppDomain.CurrentDomain.BaseDirectory);
+            }
+        }
+
+        public static string NewFolder()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "ActionUILibraryTests", Path.GetRandomFileName());
+            Directory.CreateDirectory(folder);
+            return folder;
+        }
+
+        /// <summary>
+        /// The text of a message box, as Mono's message box window keeps it.
+        /// </summary>
+        public static string MessageText(Form window)
+        {
+            var field = window.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            return field == null ? null : (string)field.GetValue(window);
+        }
+
+        /// <summary>
+        /// Runs action while a timer hands each window that opens to onWindow, once.
+        /// </summary>
+        public static T WithWindows<T>(Func<T> action, Action<Form> onWindow)
+        {
+            var seen = new System.Collections.Generic.HashSet<Form>();
+            using (Timer timer = new Timer { Interval = 200 })
+            {
+                timer.Tick += delegate
+                {
+                    foreach (Form form in Application.OpenForms)
+                    {
+                        if (form.Visible && seen.Add(form))
+                        {
+                            onWindow(form);
+                            return;
+                        }
+                    }
+                };
+                timer.Start();
+                return action();
+            }
+        }
+    }
+}

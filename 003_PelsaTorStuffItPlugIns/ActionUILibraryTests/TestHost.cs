@@ -13,7 +13,7 @@ namespace ActionUILibraryTests
     /// </summary>
     internal static class TestHost
     {
-        public static readonly OfficeApplication Word = new OfficeApplication("Word");
+        public static OfficeApplication Word = new OfficeApplication("Word");
 
         static TestHost()
         {
@@ -21,6 +21,19 @@ namespace ActionUILibraryTests
             {
                 key.SetValue("Install Path", AppDomain.CurrentDomain.BaseDirectory);
             }
+        }
+
+        /// <summary>
+        /// A Word stand-in with no documents, which the library's Word wrapper takes up afresh.
+        /// </summary>
+        public static OfficeApplication NewWord()
+        {
+            typeof(PelsaTor.StuffItPlugIns.ActionUILibrary.GlobalDS).Assembly
+                .GetType("PelsaTor.StuffItPlugIns.ActionUILibrary.MSWordApp")
+                .GetField("instance", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static)
+                .SetValue(null, null);
+            Word = new OfficeApplication("Word");
+            return Word;
         }
 
         public static string NewFolder()
@@ -53,7 +66,10 @@ namespace ActionUILibraryTests
                     {
                         if (form.Visible && seen.Add(form))
                         {
-                            onWindow(form);
+                            // Handed on after the tick, so a window that the handler opens in
+                            // turn is seen by the next tick.
+                            Form window = form;
+                            window.BeginInvoke(new Action(() => onWindow(window)));
                             return;
                         }
                     }

@@ -299,6 +299,15 @@ namespace OfficeStandIn
         }
 
         public string Name { get; private set; }
+
+        /// <summary>
+        /// The title of the program's window, which names the program.
+        /// </summary>
+        public string Caption
+        {
+            get { return Name; }
+        }
+
         public string DefaultExtension { get; private set; }
         public string NewDocumentName { get; private set; }
         public bool Visible { get; set; }

@@ -275,8 +275,16 @@ namespace OfficeStandIn
     {
         private readonly OfficeDocuments documents;
 
-        public OfficeApplication(string program)
+        public OfficeApplication(string program) : this(program, "11.0")
         {
+        }
+
+        /// <summary>
+        /// The program with its version: "11.0" (Office 2003) or "12.0" (Office 2007, the ribbon).
+        /// </summary>
+        public OfficeApplication(string program, string version)
+        {
+            Version = version;
             documents = new OfficeDocuments(this);
             switch (program.ToLowerInvariant())
             {
@@ -296,6 +304,24 @@ namespace OfficeStandIn
                     NewDocumentName = "Document";
                     break;
             }
+            CommandBars = new CommandBars();
+            CommandBars.AddBuiltIn("Standard", "&New", "&Open...", "&Save", "&Print");
+            CommandBars.AddBuiltIn(Name == "Microsoft Excel" ? "Worksheet Menu Bar" : "Menu Bar", "&File", "&Edit", "&View", "&Tools", "&Help");
+            CommandBars.AddBuiltIn("File", "&New...", "&Open...", "&Close", "&Save", "Save &As...", "E&xit");
+            CommandBars.AddBuiltIn("Tools", "&Spelling...", "&Customize...", "&Options...");
+            CommandBars.AddBuiltIn("Help", "&Help", "&About");
+        }
+
+        public string Version { get; private set; }
+
+        /// <summary>
+        /// The built-in bars and menus.
+        /// </summary>
+        public CommandBars CommandBars { get; private set; }
+
+        public OfficeApplication Application
+        {
+            get { return this; }
         }
 
         public string Name { get; private set; }

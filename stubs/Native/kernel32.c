@@ -1,4 +1,4 @@
-/* Stand-in for the one Windows kernel32 entry that the plug-ins reach here:
+/* Part of libwinapi.so, the stand-in for Windows API entries. The one kernel32 entry that the plug-ins reach here:
  * GetPrivateProfileString, reading a key of a section of an INI file (ANSI strings). */
 #include <stdio.h>
 #include <string.h>

@@ -1,0 +1,116 @@
+Imports Microsoft.Office.Core
+Imports Microsoft.Win32
+Imports OfficeStandIn
+Imports StuffItOfficePlugIns
+
+Public Class CommandTests
+
+    ''' <summary>
+    ''' Presses the control while a timer hands each window that opens to onWindow, once.
+    ''' </summary>
+    Private Shared Sub PressWithWindows(ByVal control As CommandBarControl, ByVal onWindow As Action(Of Form))
+        Dim seen As New HashSet(Of Form)()
+        Using timer As New Timer() With {.Interval = 200}
+            AddHandler timer.Tick, Sub()
+                                       For Each window As Form In Application.OpenForms
+                                           If window.Visible AndAlso seen.Add(window) Then
+                                               Dim shown As Form = window
+                                               window.BeginInvoke(New Action(Sub() onWindow(shown)))
+                                               Return
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            control.Execute()
+        End Using
+    End Sub
+
+    Private Shared Function Control(ByVal application As OfficeApplication, ByVal bar As String, ByVal caption As String) As CommandBarControl
+        Return application.CommandBars(bar).Controls.Cast(Of CommandBarControl)().First(Function(c) c.Caption = caption OrElse c.Tag = caption)
+    End Function
+
+    Private Shared Function Start(ByVal application As OfficeApplication, ByVal ParamArray values() As String) As Connect
+        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options")
+            key.SetValue("Install Path", AppDomain.CurrentDomain.BaseDirectory)
+            For i As Integer = 0 To values.Length - 1 Step 2
+                key.SetValue(values(i), values(i + 1))
+            Next
+        End Using
+        Dim addIn As New Connect()
+        Dim custom As Array = New Object() {}
+        addIn.OnConnection(application, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, custom)
+        addIn.OnStartupComplete(custom)
+        Return addIn
+    End Function
+
+    <Fact>
+    Public Sub SaveButtonArchivesTheOpenDocumentsAndBacksThemUp()
+        Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        File.WriteAllText(Path.Combine(folder, "memo.doc"), "Memo")
+        Dim backup As String = Path.Combine(folder, "backup")
+        Dim word As New OfficeApplication("Word", "11.0")
+        word.Documents.Open(Path.Combine(folder, "memo.doc"))
+        Start(word, "EnableBackUp", "True", "BackUpPath", backup, "BackUpPeriod", "30")
+
+        PressWithWindows(Control(word, "StuffIt Plugins for Microsoft Office", "StuffItSaveFileTag"), Sub(window)
+            Dim fields = window.Controls.OfType(Of TextBox)().ToArray()
+            If fields.Length > 0 Then
+                fields(0).Text = "memo archive"
+                fields(1).Text = folder
+                window.Controls.OfType(Of ComboBox)()(0).SelectedIndex = 0
+                window.Controls.OfType(Of ComboBox)()(1).SelectedIndex = 0
+                window.Controls.OfType(Of CheckBox)().Single().Checked = False
+                window.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+            Else
+                window.Close()
+            End If
+        End Sub)
+
+        Assert.True(File.Exists(Path.Combine(folder, "memo archive.sitx")))
+        Assert.Single(Directory.GetFiles(Directory.GetDirectories(backup).Single(), "memo.doc"))
+    End Sub
+
+    <Fact>
+    Public Sub OptionsOkRefusesAMissingBackupFolderAndDaysOutOfRangeThenSaves()
+        Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim word As New OfficeApplication("Word", "11.0")
+        Start(word, "EnableBackUp", "True", "MoveFileToBackupFolder", "1", "BackUpPath", folder, "BackUpPeriod", "30", "Integrate", "False")
+        Dim messages As New List(Of String)()
+        Dim options As Form = Nothing
+
+        PressWithWindows(Control(word, "Tools", "StuffIt Plugins Options..."), Sub(window)
+            If TypeOf window Is Options Then
+                options = window
+                options.Controls.Find("BackupFolderTextBox", True).Single().Text = ""
+                CType(window.Controls.Find("OKButton", True).Single(), Button).PerformClick()
+                Return
+            End If
+            messages.Add(CStr(window.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(window)))
+            window.Close()
+            Dim folderBox = CType(options.Controls.Find("BackupFolderTextBox", True).Single(), TextBox)
+            Dim days = options.Controls.Find("DaysNumericUpDown", True).Single()
+            If messages.Count = 1 Then
+                folderBox.Text = "/no/such/folder"
+            ElseIf messages.Count = 2 Then
+                folderBox.Text = folder
+                days.Text = "400"
+            ElseIf messages.Count = 3 Then
+                folderBox.Text = folder
+                days.Text = "10"
+            End If
+            CType(options.Controls.Find("OKButton", True).Single(), Button).PerformClick()
+            ' OK closes the dialog through Form.ActiveForm, which stays Nothing with no window
+            ' manager; the test closes it after the last OK.
+            If messages.Count = 3 Then options.Close()
+        End Sub)
+
+        Assert.Equal(3, messages.Count)
+        Assert.Equal("Please choose an existing backup folder.", messages(0))
+        Assert.Contains("/no/such/folder does not exist", messages(1))
+        Assert.Equal("Please enter a backup history between 1 and 365 days.", messages(2))
+        Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options")
+        Assert.Equal(folder, key.GetValue("BackUpPath"))
+        Assert.Equal("10", key.GetValue("BackUpPeriod"))
+    End Sub
+
+End Class

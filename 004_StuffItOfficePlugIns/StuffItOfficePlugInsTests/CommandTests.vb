@@ -29,20 +29,6 @@ Public Class CommandTests
         Return application.CommandBars(bar).Controls.Cast(Of CommandBarControl)().First(Function(c) c.Caption = caption OrElse c.Tag = caption)
     End Function
 
-    Private Shared Function Start(ByVal application As OfficeApplication, ByVal ParamArray values() As String) As Connect
-        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options")
-            key.SetValue("Install Path", AppDomain.CurrentDomain.BaseDirectory)
-            For i As Integer = 0 To values.Length - 1 Step 2
-                key.SetValue(values(i), values(i + 1))
-            Next
-        End Using
-        Dim addIn As New Connect()
-        Dim custom As Array = New Object() {}
-        addIn.OnConnection(application, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, custom)
-        addIn.OnStartupComplete(custom)
-        Return addIn
-    End Function
-
     <Fact>
     Public Sub SaveButtonArchivesTheOpenDocumentsAndBacksThemUp()
         Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
@@ -50,7 +36,7 @@ Public Class CommandTests
         Dim backup As String = Path.Combine(folder, "backup")
         Dim word As New OfficeApplication("Word", "11.0")
         word.Documents.Open(Path.Combine(folder, "memo.doc"))
-        Start(word, "EnableBackUp", "True", "BackUpPath", backup, "BackUpPeriod", "30")
+        ConnectTests.Start(word, "EnableBackUp", "True", "BackUpPath", backup, "BackUpPeriod", "30")
 
         PressWithWindows(Control(word, "StuffIt Plugins for Microsoft Office", "StuffItSaveFileTag"), Sub(window)
             Dim fields = window.Controls.OfType(Of TextBox)().ToArray()
@@ -74,7 +60,7 @@ Public Class CommandTests
     Public Sub OptionsOkRefusesAMissingBackupFolderAndDaysOutOfRangeThenSaves()
         Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
         Dim word As New OfficeApplication("Word", "11.0")
-        Start(word, "EnableBackUp", "True", "MoveFileToBackupFolder", "1", "BackUpPath", folder, "BackUpPeriod", "30", "Integrate", "False")
+        ConnectTests.Start(word, "EnableBackUp", "True", "MoveFileToBackupFolder", "1", "BackUpPath", folder, "BackUpPeriod", "30", "Integrate", "False")
         Dim messages As New List(Of String)()
         Dim options As Form = Nothing
 

@@ -13,7 +13,7 @@ Public Class ConnectTests
     ''' The Options key as the installer leaves it, plus the given values, and the add-in started
     ''' in the application as the host example starts it.
     ''' </summary>
-    Private Shared Function Start(ByVal application As OfficeApplication, ByVal ParamArray values() As String) As Connect
+    Friend Shared Function Start(ByVal application As OfficeApplication, ByVal ParamArray values() As String) As Connect
         Registry.CurrentUser.DeleteSubKeyTree(OptionsKey, False)
         Registry.CurrentUser.DeleteSubKeyTree(PluginsKey, False)
         Using key As RegistryKey = Registry.CurrentUser.CreateSubKey(OptionsKey)

@@ -145,7 +145,8 @@ Friend Module GlobalFunctions
             Else
                 'If the file is not in the Outlook attachments location then save it
                 TempFilePath = GetTempDir() & "StuffItOL"
-                If Dir(TempFilePath, FileAttribute.Normal).Equals("") Then
+                ' Dir of an existing folder gives Nothing under Mono, which = treats as "".
+                If Dir(TempFilePath, FileAttribute.Normal) = "" Then
                     Directory.CreateDirectory(TempFilePath)
                 End If
                 AttachmentObect.SaveAsFile(TempFilePath & "\" & FileNameString)

@@ -99,11 +99,19 @@ namespace Microsoft.Office.Core
         }
 
         /// <summary>
-        /// The control at a position counted from 1.
+        /// The control with a caption, or at a position counted from 1; an unknown caption throws.
         /// </summary>
         public CommandBarControl this[object Index]
         {
-            get { return controls[Convert.ToInt32(Index) - 1]; }
+            get
+            {
+                if (!(Index is string))
+                    return controls[Convert.ToInt32(Index) - 1];
+                CommandBarControl control = controls.Find(c => c.Caption == (string)Index);
+                if (control == null)
+                    throw new ArgumentException("No control captioned " + Index);
+                return control;
+            }
         }
 
         /// <summary>

@@ -1,6 +1,7 @@
 // Host example: plays Word, Excel or PowerPoint (the OfficeStandIn application) for the Office
-// add-in, as Office loads a COM add-in.
+// add-in, as Office loads a COM add-in, or Outlook for the Outlook add-in (OutlookHost.cs).
 //   OfficeHost <Word|Excel|PowerPoint> <11.0|12.0> [documents...]
+//   OfficeHost Outlook <11.0|12.0>
 // It opens the documents, creates the add-in by its ProgId, connects it, and shows one window with
 // the documents and the program's menus and toolbars (on 11.0) or the add-in's ribbon buttons (on
 // 12.0). Closing the window disconnects the add-in.
@@ -88,9 +89,17 @@ namespace OfficeHost
 
         private ToolStripItem Item(CommandBarControl control)
         {
+            return Item(control, ShowDocuments);
+        }
+
+        /// <summary>
+        /// A menu item that presses the control, then refreshes what the window shows.
+        /// </summary>
+        internal static ToolStripItem Item(CommandBarControl control, Action refresh)
+        {
             string text = string.IsNullOrEmpty(control.Caption) ? control.TooltipText : control.Caption;
             ToolStripMenuItem item = new ToolStripMenuItem(text.Replace("&", ""));
-            item.Click += delegate { control.Execute(); ShowDocuments(); };
+            item.Click += delegate { control.Execute(); refresh(); };
             return item;
         }
 
@@ -124,6 +133,11 @@ namespace OfficeHost
             Application.EnableVisualStyles();
             string program = args.Length > 0 ? args[0] : "Word";
             string version = args.Length > 1 ? args[1] : "11.0";
+            if (program.Equals("Outlook", StringComparison.OrdinalIgnoreCase))
+            {
+                OutlookWindow.Run(version);
+                return;
+            }
             OfficeApplication application = new OfficeApplication(program, version);
             foreach (string file in args.Skip(2))
                 application.Documents.Open(file);

@@ -1,0 +1,83 @@
+Imports Ionic.Zip
+Imports Microsoft.Office.Core
+Imports Microsoft.Office.Interop.Outlook
+Imports Microsoft.Win32
+Imports StuffItOutlookAddin
+
+<Collection("Outlook add-in")>
+Public Class ConnectTests
+
+    Private Shared Function Captions(ByVal bar As CommandBar) As String()
+        Return bar.Controls.Cast(Of CommandBarControl)().Select(Function(c) c.Caption).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub StartUpAddsTheToolsAndHelpItemsAndReadsOutlooksSettings()
+        Dim outlook As ApplicationClass = Start()
+
+        Assert.Equal(New String() {"&Send/Receive", "Address &Book...", "Rules and Alerts...", "StuffIt Plugins Options...", "&Options..."}, Captions(outlook.CommandBars("Tools")))
+        Assert.Equal("StuffIt Plugins Help", Captions(outlook.CommandBars("Help")).Last())
+        Assert.Equal("11.0", GlobalData.OLVersionString)
+        Assert.Equal(AttachmentFolder & "\", GlobalData.OutlookAttachmentsPathString)
+    End Sub
+
+    <Fact>
+    Public Sub ANewMailGetsTheInsertItem()
+        Dim outlook As ApplicationClass = Start()
+
+        outlook.InspectorWindows.NewMail()
+
+        Dim insert As CommandBar = CType(outlook.ActiveInspector(), Inspector).CommandBars("Insert")
+        Assert.Equal("File as Compressed &Attachment", insert.Controls(2).Caption)
+        Assert.Equal("InsertFileMenuTag", insert.Controls(2).Tag)
+    End Sub
+
+    <Fact>
+    Public Sub TheInsertItemAttachesAnArchiveOfTheChosenFile()
+        Dim outlook As ApplicationClass = Start()
+        Dim mail As MailItemClass = outlook.InspectorWindows.NewMail()
+        Dim report As String = NewFile("report.txt", "Quarterly figures")
+
+        WithWindows(Sub() CType(outlook.ActiveInspector(), Inspector).CommandBars("Insert").Controls("File as Compressed &Attachment").Execute(),
+                    Sub(window)
+                        window.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = report
+                        window.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                    End Sub)
+
+        Dim archive As AttachmentClass = CType(mail.Attachments.Item(1), AttachmentClass)
+        Assert.Equal("report.txt.sitx", archive.FileName)
+        Using zip As ZipFile = ZipFile.Read(New MemoryStream(archive.Content))
+            Assert.Equal(New String() {"report.txt"}, zip.EntryFileNames.ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OptionsChecksNewExtensionsAndSavesTheJoinedList()
+        Dim outlook As ApplicationClass = Start()
+        Dim messages As New List(Of String)()
+
+        WithWindows(Sub() outlook.CommandBars("Tools").Controls("StuffIt Plugins Options...").Execute(),
+                    Sub(window)
+                        If Not TypeOf window Is Options Then
+                            messages.Add(MessageText(window))
+                            window.Close()
+                            Return
+                        End If
+                        For Each extension As String In New String() {"", "a*b", ".ZIP", "doc"}
+                            window.Controls.Find("ExtensionTextBox", True).Single().Text = extension
+                            Click(window, "AddButton")
+                        Next
+                        Dim list = CType(window.Controls.Find("FileTypeListBox", True).Single(), ListBox)
+                        list.SetSelected(list.Items.IndexOf(".rar"), True)
+                        Click(window, "RemoveButton")
+                        Click(window, "OKButton")
+                    End Sub)
+
+        Assert.Equal(3, messages.Count)
+        Assert.StartsWith("No File Type was entered", messages(0))
+        Assert.StartsWith("Please enter a valid file extension", messages(1))
+        Assert.StartsWith("The specified extension already exists", messages(2))
+        Assert.Equal(".doc;.sitx;.zip", Registry.CurrentUser.OpenSubKey("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options").GetValue("Extensions"))
+    End Sub
+
+End Class

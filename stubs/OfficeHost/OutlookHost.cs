@@ -72,7 +72,14 @@ namespace OfficeHost
                 Build();
             };
             ToolStripButton send = new ToolStripButton("Send");
-            send.Click += delegate { mail.SendMail(); Build(); };
+            send.Click += delegate
+            {
+                mail.SendMail();
+                // The add-in's send dialog disposes itself while it is shown; Mono then leaves
+                // the windows that the dialog disabled disabled.
+                Enabled = true;
+                Build();
+            };
             mailBar.Items.Add(attach);
             mailBar.Items.Add(send);
             foreach (AttachmentClass attachment in mail.Attachments)

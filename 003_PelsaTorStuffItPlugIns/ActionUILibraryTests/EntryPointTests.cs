@@ -91,8 +91,13 @@ namespace ActionUILibraryTests
 
             bool result = TestHost.WithWindows(() => EntryPoint.OpenCompressedFile(word), window =>
             {
-                window.Controls.OfType<ComboBox>().First(c => c.DropDownStyle != ComboBoxStyle.DropDownList).Text = archive;
-                window.Controls.OfType<Button>().First(b => b.Text == "Open").PerformClick();
+                // The archive's folder first, so that the folder the dialog starts in, which may
+                // be gone, does not matter.
+                foreach (string name in new[] { folder, archive })
+                {
+                    window.Controls.OfType<ComboBox>().First(c => c.DropDownStyle != ComboBoxStyle.DropDownList).Text = name;
+                    window.Controls.OfType<Button>().First(b => b.Text == "Open").PerformClick();
+                }
             });
 
             Assert.True(result);

@@ -24,7 +24,13 @@ Public Class SendTests
         Dim outlook As ApplicationClass = Start("AlwaysCompressFiles", "1", "CompressionMode", "ZIP")
         Dim mail As MailItemClass = MailWith(outlook, "notes.txt", "plan.doc", "old.zip")
 
-        Assert.True(mail.SendMail())
+        ' The add-in's dialog disables the host's window while it is open, and gives it back when
+        ' it closes, also when OK is pressed for the user before it is shown.
+        Using host As New Form()
+            host.Show()
+            Assert.True(mail.SendMail())
+            Assert.True(host.Enabled)
+        End Using
 
         Assert.Equal(New String() {"old.zip", "plan.doc.zip"}, Names(mail).OrderBy(Function(n) n).ToArray())
         Assert.Equal(New String() {"notes.txt", "plan.doc"}, Entries(mail.Attachments.Cast(Of Attachment)().First(Function(a) a.FileName = "plan.doc.zip")))

@@ -303,7 +303,7 @@ Public Class CompressAttachments
             ' close the dialog.
             If Convert.ToString(nCompressReturn) = 0 Then
                 'Close the form
-                Me.Dispose()
+                Me.Close()
             ElseIf Convert.ToString(nCompressReturn) = 102 Then ' for open attachments compression
                 ' The dialog stays open with the settings already saved, so the user can close the
                 ' attachments and press OK again.
@@ -311,7 +311,7 @@ Public Class CompressAttachments
                 Exit Sub
             Else
                 'Close the form
-                Me.Dispose()
+                Me.Close()
             End If
 
         Catch exc As Exception
@@ -320,7 +320,7 @@ Public Class CompressAttachments
             If Not exc.Source.Equals("StuffItOutlookAddin") Then
                 MsgBox(exc.Message, MsgBoxStyle.Critical, "StuffIt Plugins for Microsoft Office")
             Else
-                Me.Dispose()
+                Me.Close()
             End If
 
         End Try

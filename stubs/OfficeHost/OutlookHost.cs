@@ -75,9 +75,6 @@ namespace OfficeHost
             send.Click += delegate
             {
                 mail.SendMail();
-                // The add-in's send dialog disposes itself while it is shown; Mono then leaves
-                // the windows that the dialog disabled disabled.
-                Enabled = true;
                 Build();
             };
             mailBar.Items.Add(attach);

@@ -5,26 +5,6 @@ Imports StuffItOfficePlugIns
 
 Public Class CommandTests
 
-    ''' <summary>
-    ''' Presses the control while a timer hands each window that opens to onWindow, once.
-    ''' </summary>
-    Private Shared Sub PressWithWindows(ByVal control As CommandBarControl, ByVal onWindow As Action(Of Form))
-        Dim seen As New HashSet(Of Form)()
-        Using timer As New Timer() With {.Interval = 200}
-            AddHandler timer.Tick, Sub()
-                                       For Each window As Form In Application.OpenForms
-                                           If window.Visible AndAlso seen.Add(window) Then
-                                               Dim shown As Form = window
-                                               window.BeginInvoke(New Action(Sub() onWindow(shown)))
-                                               Return
-                                           End If
-                                       Next
-                                   End Sub
-            timer.Start()
-            control.Execute()
-        End Using
-    End Sub
-
     Private Shared Function Control(ByVal application As OfficeApplication, ByVal bar As String, ByVal caption As String) As CommandBarControl
         Return application.CommandBars(bar).Controls.Cast(Of CommandBarControl)().First(Function(c) c.Caption = caption OrElse c.Tag = caption)
     End Function
@@ -38,7 +18,7 @@ Public Class CommandTests
         word.Documents.Open(Path.Combine(folder, "memo.doc"))
         ConnectTests.Start(word, "EnableBackUp", "True", "BackUpPath", backup, "BackUpPeriod", "30")
 
-        PressWithWindows(Control(word, "StuffIt Plugins for Microsoft Office", "StuffItSaveFileTag"), Sub(window)
+        WithWindows(Sub() Control(word, "StuffIt Plugins for Microsoft Office", "StuffItSaveFileTag").Execute(), Sub(window)
             Dim fields = window.Controls.OfType(Of TextBox)().ToArray()
             If fields.Length > 0 Then
                 fields(0).Text = "memo archive"
@@ -64,14 +44,14 @@ Public Class CommandTests
         Dim messages As New List(Of String)()
         Dim options As Form = Nothing
 
-        PressWithWindows(Control(word, "Tools", "StuffIt Plugins Options..."), Sub(window)
+        WithWindows(Sub() Control(word, "Tools", "StuffIt Plugins Options...").Execute(), Sub(window)
             If TypeOf window Is Options Then
                 options = window
                 options.Controls.Find("BackupFolderTextBox", True).Single().Text = ""
                 CType(window.Controls.Find("OKButton", True).Single(), Button).PerformClick()
                 Return
             End If
-            messages.Add(CStr(window.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(window)))
+            messages.Add(MessageText(window))
             window.Close()
             Dim folderBox = CType(options.Controls.Find("BackupFolderTextBox", True).Single(), TextBox)
             Dim days = options.Controls.Find("DaysNumericUpDown", True).Single()

@@ -7,6 +7,28 @@ Imports StuffItOutlookAddin
 <Collection("Outlook add-in")>
 Public Class ConnectTests
 
+    Private Declare Function dup Lib "libc" (ByVal fd As Integer) As Integer
+    Private Declare Function dup2 Lib "libc" (ByVal fd As Integer, ByVal fd2 As Integer) As Integer
+    Private Declare Function close Lib "libc" (ByVal fd As Integer) As Integer
+
+    ''' <summary>
+    ''' What native code writes to standard output (file descriptor 1) while the action runs.
+    ''' </summary>
+    Private Shared Function NativeOutput(ByVal action As Action) As String
+        Dim file As String = Path.GetTempFileName()
+        Dim saved As Integer = dup(1)
+        Using stream As New FileStream(file, FileMode.Create)
+            dup2(CInt(stream.SafeFileHandle.DangerousGetHandle()), 1)
+            Try
+                action()
+            Finally
+                dup2(saved, 1)
+                close(saved)
+            End Try
+        End Using
+        Return IO.File.ReadAllText(file)
+    End Function
+
     Private Shared Function Captions(ByVal bar As CommandBar) As String()
         Return bar.Controls.Cast(Of CommandBarControl)().Select(Function(c) c.Caption).ToArray()
     End Function
@@ -19,6 +41,15 @@ Public Class ConnectTests
         Assert.Equal("StuffIt Plugins Help", Captions(outlook.CommandBars("Help")).Last())
         Assert.Equal("11.0", GlobalData.OLVersionString)
         Assert.Equal(AttachmentFolder & "\", GlobalData.OutlookAttachmentsPathString)
+    End Sub
+
+    <Fact>
+    Public Sub HelpAsksTheViewerForTheOutlookTopicOfTheHelpFileBesideTheAddIn()
+        Dim outlook As ApplicationClass = Start()
+
+        Dim output As String = NativeOutput(Sub() outlook.CommandBars("Help").Controls("StuffIt Plugins Help").Execute())
+
+        Assert.Equal("HTML Help: help file " & AppDomain.CurrentDomain.BaseDirectory & "\StuffItPluginHelp.chm, topic Office Plugins/StuffIt for Outlook.htm" & vbLf, output)
     End Sub
 
     <Fact>

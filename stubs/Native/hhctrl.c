@@ -6,12 +6,12 @@
 
 void *HtmlHelpA(void *hwndCaller, const char *file, unsigned int command, unsigned long data)
 {
-    const char *topic = file ? strstr(file, "::") : NULL;
-    int length = file ? (int)(topic ? (size_t)(topic - file) : strlen(file)) : 0;
+    const char *topic = strstr(file, "::");
     (void)hwndCaller;
     (void)command;
     (void)data;
-    printf("HTML Help: help file %.*s, topic %s\n", length, file ? file : "", topic ? topic + 2 : "");
+    printf("HTML Help: help file %.*s, topic %s\n", (int)(topic ? (size_t)(topic - file) : strlen(file)), file,
+           topic ? topic + 2 : "");
     fflush(stdout);
     return NULL;
 }

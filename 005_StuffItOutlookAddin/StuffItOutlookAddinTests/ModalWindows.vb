@@ -18,16 +18,24 @@ Friend Module ModalWindows
     End Function
 
     ''' <summary>
-    ''' Runs action while a timer hands each window that opens to onWindow, once.
+    ''' Runs action while a timer hands each window that opens to onWindow, once. What onWindow
+    ''' raises, which Mono's BeginInvoke would drop, is raised again when action returns.
     ''' </summary>
     Public Sub WithWindows(ByVal action As Action, ByVal onWindow As Action(Of Form))
         Dim seen As New HashSet(Of Form)()
+        Dim failure As Runtime.ExceptionServices.ExceptionDispatchInfo = Nothing
         Using timer As New Timer() With {.Interval = 200}
             AddHandler timer.Tick, Sub()
                                        For Each window As Form In System.Windows.Forms.Application.OpenForms
                                            If window.Visible AndAlso seen.Add(window) Then
                                                Dim shown As Form = window
-                                               window.BeginInvoke(New Action(Sub() onWindow(shown)))
+                                               window.BeginInvoke(New Action(Sub()
+                                                                                 Try
+                                                                                     onWindow(shown)
+                                                                                 Catch ex As Exception
+                                                                                     failure = Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex)
+                                                                                 End Try
+                                                                             End Sub))
                                                Return
                                            End If
                                        Next
@@ -35,6 +43,7 @@ Friend Module ModalWindows
             timer.Start()
             action()
         End Using
+        If failure IsNot Nothing Then failure.Throw()
     End Sub
 
 End Module

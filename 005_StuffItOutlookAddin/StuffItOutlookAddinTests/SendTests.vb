@@ -65,6 +65,7 @@ Public Class SendTests
         Dim mail As MailItemClass = MailWith(outlook, "secret.txt")
 
         WithWindows(Sub() mail.SendMail(), Sub(window)
+                                               If Not window.Text.StartsWith("Password for") Then Return
                                                window.Controls.OfType(Of TextBox)().Single().Text = "s3cret"
                                                window.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
                                            End Sub)

@@ -45,31 +45,28 @@ Public Class CommandTests
         Dim options As Form = Nothing
 
         WithWindows(Sub() Control(word, "Tools", "StuffIt Plugins Options...").Execute(), Sub(window)
-            If TypeOf window Is Options Then
-                options = window
-                options.Controls.Find("BackupFolderTextBox", True).Single().Text = ""
-                CType(window.Controls.Find("OKButton", True).Single(), Button).PerformClick()
+            If Not TypeOf window Is Options Then
+                messages.Add(MessageText(window))
+                window.Close()
                 Return
             End If
-            messages.Add(MessageText(window))
-            window.Close()
-            Dim folderBox = CType(options.Controls.Find("BackupFolderTextBox", True).Single(), TextBox)
-            Dim days = options.Controls.Find("DaysNumericUpDown", True).Single()
-            If messages.Count = 1 Then
-                folderBox.Text = "/no/such/folder"
-            ElseIf messages.Count = 2 Then
-                folderBox.Text = folder
-                days.Text = "400"
-            ElseIf messages.Count = 3 Then
-                folderBox.Text = folder
-                days.Text = "10"
-            End If
-            CType(options.Controls.Find("OKButton", True).Single(), Button).PerformClick()
-            ' OK closes the dialog through Form.ActiveForm, which stays Nothing with no window
-            ' manager; the test closes it after the last OK.
-            If messages.Count = 3 Then options.Close()
+            options = window
+            Dim folderBox = window.Controls.Find("BackupFolderTextBox", True).Single()
+            Dim days = window.Controls.Find("DaysNumericUpDown", True).Single()
+            folderBox.Text = ""
+            Click(window, "OKButton")
+            folderBox.Text = "/no/such/folder"
+            Click(window, "OKButton")
+            folderBox.Text = folder
+            days.Text = "400"
+            Click(window, "OKButton")
+            days.Text = "10"
+            Click(window, "OKButton")
+            ' A dialog that the last OK leaves open is closed here, so the check below fails instead of hanging.
+            If Not window.IsDisposed Then window.Close()
         End Sub)
 
+        Assert.True(options.IsDisposed)
         Assert.Equal(3, messages.Count)
         Assert.Equal("Please choose an existing backup folder.", messages(0))
         Assert.Contains("/no/such/folder does not exist", messages(1))
@@ -77,6 +74,20 @@ Public Class CommandTests
         Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options")
         Assert.Equal(folder, key.GetValue("BackUpPath"))
         Assert.Equal("10", key.GetValue("BackUpPeriod"))
+    End Sub
+
+    <Fact>
+    Public Sub OptionsCancelClosesTheDialogAndSavesNothing()
+        Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim word As New OfficeApplication("Word", "11.0")
+        ConnectTests.Start(word, "EnableBackUp", "True", "BackUpPath", folder, "BackUpPeriod", "30")
+
+        WithWindows(Sub() Control(word, "Tools", "StuffIt Plugins Options...").Execute(), Sub(window)
+            window.Controls.Find("DaysNumericUpDown", True).Single().Text = "10"
+            Click(window, "CancelOptionsButton")
+        End Sub)
+
+        Assert.Equal("30", Registry.CurrentUser.OpenSubKey("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options").GetValue("BackUpPeriod"))
     End Sub
 
 End Class

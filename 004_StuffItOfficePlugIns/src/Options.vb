@@ -100,11 +100,11 @@ Public Class Options
 
             SetRegistryKeyValue("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options", "MoveFileToBackupFolder", CStr(GlobalData.ApplicationSettingObject.MoveFileToBackupFolder))
 
-            ' Errors from closing or disposing the active form are ignored, so they never show up
+            ' Errors from closing or disposing the dialog are ignored, so they never show up
             ' as a validation message.
             Try
-                Form.ActiveForm.Close()
-                Form.ActiveForm.Dispose()
+                Me.Close()
+                Me.Dispose()
             Catch ex As Exception
             End Try
         Catch sExce As Exception
@@ -221,8 +221,8 @@ Public Class Options
     End Sub
 
     Private Sub CancelOptionsButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelOptionsButton.Click
-        Form.ActiveForm.Close()
-        Form.ActiveForm.Dispose()
+        Me.Close()
+        Me.Dispose()
     End Sub
 
     Private Sub ShowHelpButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowHelpButton.Click

@@ -111,4 +111,17 @@ Public Class ConnectTests
         Assert.Equal(".doc;.sitx;.zip", Registry.CurrentUser.OpenSubKey("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options").GetValue("Extensions"))
     End Sub
 
+    <Fact>
+    Public Sub OptionsCancelClosesTheDialogAndSavesNothing()
+        Dim outlook As ApplicationClass = Start()
+
+        WithWindows(Sub() outlook.CommandBars("Tools").Controls("StuffIt Plugins Options...").Execute(),
+                    Sub(window)
+                        CType(window.Controls.Find("ZipRadioButton", True).Single(), RadioButton).Checked = True
+                        Click(window, "CancelOptionsButton")
+                    End Sub)
+
+        Assert.Equal("SITX", Registry.CurrentUser.OpenSubKey("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options").GetValue("CompressionMode"))
+    End Sub
+
 End Class

@@ -214,8 +214,8 @@ Public Class Options
     ''' </summary>
     Private Sub CancelOptionsButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CancelOptionsButton.Click
         'Respond to Cancel Button Click event
-        Form.ActiveForm.Close()
-        Form.ActiveForm.Dispose()
+        Me.Close()
+        Me.Dispose()
     End Sub
 
 

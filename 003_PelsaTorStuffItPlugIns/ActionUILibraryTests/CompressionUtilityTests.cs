@@ -48,5 +48,45 @@ namespace ActionUILibraryTests
             string stamped = Assert.Single(Directory.GetDirectories(backup));
             Assert.Equal(new[] { "letter.doc", "report.doc" }, Directory.GetFiles(stamped).Select(Path.GetFileName).OrderBy(n => n));
         }
+
+        [Fact]
+        public void TheHelpersLogIsShownWhateverTheLengthOfItsName()
+        {
+            string logName = "Archive_of_the_quarterly_reports_and_letters";
+            string logs = Directory.CreateDirectory(Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.LocalApplicationData), "PelsaTor", "Logs")).FullName;
+            File.WriteAllText(Path.Combine(logs, logName + ".log"), "Created archive reports.sitx");
+            string ini = Path.GetTempFileName();
+            File.WriteAllText(ini, "[CmdLine]\r\nLogFile=" + logName + "\r\n");
+            string logText = null;
+
+            TestHost.WithWindows(() => typeof(CompressionUtility).GetMethod("ReadLogFile", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                    .Invoke(CompressionUtility.Instance, new object[] { ini, 0 }),
+                window => { logText = TestHost.MessageText(window); window.Close(); });
+
+            Assert.Equal("Created archive reports.sitx", logText);
+        }
+
+        [Fact]
+        public void EmailSendReportsAMailThatFailedAndKeepsItsArchive()
+        {
+            string folder = TestHost.NewFolder();
+            string archive = Path.Combine(folder, "documents.zip");
+            File.WriteAllText(archive, "archive");
+            SendToDestination.Destroy();
+            CompressionFormData.Instance.DestinationIndex = 1;
+            EmailFormData.Instance.KeepArchiveAfterSend = false;
+            // An attachment that is gone: the mail client writes no message.
+            GlobalDS.Instance.TargetArchives.Add(Path.Combine(folder, "gone.zip"));
+            GlobalDS.Instance.TargetArchives.Add(archive);
+
+            Assert.False(SendToDestination.Instance.Send());
+            Assert.True(File.Exists(archive));
+
+            GlobalDS.Instance.TargetArchives.RemoveAt(0);
+            Assert.True(SendToDestination.Instance.Send());
+            Assert.False(File.Exists(archive));
+            SendToDestination.Destroy();
+            EmailFormData.Instance.KeepArchiveAfterSend = true;
+        }
     }
 }

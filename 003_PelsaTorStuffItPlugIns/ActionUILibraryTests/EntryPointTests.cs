@@ -54,6 +54,9 @@ namespace ActionUILibraryTests
             OfficeApplication word = TestHost.NewWord();
             word.Documents.Open(Path.Combine(folder, "plan.doc"));
             string error = null;
+            // Word's wrapper asked for before the host is handed in takes the host up later.
+            GlobalDS.Destroy();
+            Assert.Empty(GlobalDS.Instance.Documents.GetAllOpenDocuments());
 
             bool result = TestHost.WithWindows(() => EntryPoint.SaveAsCompressedFile(word, false, null), window =>
             {

@@ -88,6 +88,19 @@ namespace ActionUILibraryTests
             Assert.True(read.encrypt);
             CompressionFormData.Destroy();
             Assert.Equal("", CompressionFormData.Instance.Passowrd);
+
+            // A folder where the file should be: nothing can be written, and the caller is told.
+            string file = Path.Combine(GlobalDS.Instance.ApplicationDataPath, ApplicationSettingsManager.CompressionFile);
+            File.Delete(file);
+            Directory.CreateDirectory(file);
+            try
+            {
+                Assert.False(CompressionConfig.PutConfiguration(read));
+            }
+            finally
+            {
+                Directory.Delete(file);
+            }
         }
 
         [Fact]
@@ -121,6 +134,13 @@ namespace ActionUILibraryTests
             typeof(CompressionUtility).GetMethod("GetAllTargetArchives", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(utility, null);
 
             Assert.Equal(new object[] { "/out/a.sitx", "/out/b=c.zip" }, GlobalDS.Instance.TargetArchives.ToArray());
+
+            // Without the header the search ends at the end of the file, with no archives.
+            File.WriteAllText(ini, "[Files]\nFile1=/d/a.doc\n");
+            System.Threading.Tasks.Task read = System.Threading.Tasks.Task.Run(() =>
+                typeof(CompressionUtility).GetMethod("GetAllTargetArchives", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(utility, null));
+            Assert.True(read.Wait(5000));
+            Assert.Empty(GlobalDS.Instance.TargetArchives);
         }
     }
 }

@@ -220,11 +220,13 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             {
                 // The INI path is quoted so paths with spaces reach the helper as one argument.
                 // WaitForExit blocks this thread until the helper ends.
-                Process p = Process.Start(CmdLinePath.GetCmdLinePath(), string.Format("-s \"{0}\"", iniFileName));
-                p.WaitForExit();
-                // IniFileName was set to the same temp path in CreateINIFile. The log name is read
-                // back from the INI the helper was given.
-                ReadLogFile(globals.iniFileObj.IniFileName, p.ExitCode);
+                using (Process p = Process.Start(CmdLinePath.GetCmdLinePath(), string.Format("-s \"{0}\"", iniFileName)))
+                {
+                    p.WaitForExit();
+                    // IniFileName was set to the same temp path in CreateINIFile. The log name is read
+                    // back from the INI the helper was given.
+                    ReadLogFile(globals.iniFileObj.IniFileName, p.ExitCode);
+                }
             }
             catch (Exception e)
             {
@@ -251,7 +253,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             try
             {
 
-                StringBuilder logFielName = new StringBuilder(30);
+                StringBuilder logFielName = new StringBuilder((int)nSize);
 
                 GetPrivateProfileString(
                                     "CmdLine",
@@ -272,11 +274,13 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                 logFile = logFile + getState;
                 fullLogFilePath = Path.Combine(logPath, logFile);
 
-                StreamReader logReader = new StreamReader(fullLogFilePath);
-                // ReadToEnd consumes the whole stream, so this loop body runs at most once.
-                while (!logReader.EndOfStream)
+                using (StreamReader logReader = new StreamReader(fullLogFilePath))
                 {
-                    logFileData = logReader.ReadToEnd();
+                    // ReadToEnd consumes the whole stream, so this loop body runs at most once.
+                    while (!logReader.EndOfStream)
+                    {
+                        logFileData = logReader.ReadToEnd();
+                    }
                 }
                 // Every hyphen is removed, not just separator lines. The double-space replace runs
                 // once, so four spaces become two, not one.
@@ -324,7 +328,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                         string compareExtension = currentFile.Extension;
                         if (dstpath.EndsWith(compareExtension))
                         {
-                            int length = dstpath.LastIndexOf(".");
+                            int length = dstpath.Length - compareExtension.Length;
                             // The loop index is appended so same-named files from different
                             // folders stay distinct. For example, C:\pics\cat.psd at index 2
                             // becomes <temp>\cat_2.jpg.
@@ -352,7 +356,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                         string compareExtension = currentFile.Extension;
                         if (dstpath.EndsWith(compareExtension))
                         {
-                            int length = dstpath.LastIndexOf(".");
+                            int length = dstpath.Length - compareExtension.Length;
                             string tempvalue = string.Format("{0}_{1}.jpg", dstpath.Substring(0, length), i);
                             if ((convert.ConvertFile(chooseFileData.OpenDocuments[i] as string, tempvalue)))
                             {
@@ -375,7 +379,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                         string compareExtension = currentFile.Extension;
                         if (dstpath.EndsWith(compareExtension))
                         {
-                            int length = dstpath.LastIndexOf(".");
+                            int length = dstpath.Length - compareExtension.Length;
                             string tempvalue = string.Format("{0}_{1}.jpg", dstpath.Substring(0, length), i);
                             if ((convert.ConvertFile(chooseFileData.OpenDocuments[i] as string, tempvalue)))
                             {
@@ -457,29 +461,34 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             bool retStatus = true;
             try
             {
-                TextReader logReader = new StreamReader(iniFileName);
-                string readData;
-                readData = ApplicationSettingsManager.IniArchiveFieldName;
-                // Skips lines until one equals IniArchiveFieldName exactly. The archive entries
-                // are the lines that follow it, up to the first empty line or end of file.
-                do
+                using (TextReader logReader = new StreamReader(iniFileName))
                 {
-                }
-                while (readData != logReader.ReadLine());
-                // The list is cleared only after the header line has been passed. If reading fails
-                // before that, the previous list stays.
-                globals.TargetArchives.Clear();
-                while (true)
-                {
-                    string iniAllArchives = logReader.ReadLine();
-                    if (string.IsNullOrEmpty(iniAllArchives))
+                    string readData;
+                    string line;
+                    readData = ApplicationSettingsManager.IniArchiveFieldName;
+                    // Skips lines until one equals IniArchiveFieldName exactly. The archive entries
+                    // are the lines that follow it, up to the first empty line or end of file. A file
+                    // without that line ends the search at its end, and the list comes out empty.
+                    do
                     {
-                        break;
+                        line = logReader.ReadLine();
                     }
-                    // Each entry keeps the text after its first '='. "Archive1=C:\out\a.sitx"
-                    // gives "C:\out\a.sitx". A line with no '=' gives IndexOf -1, so Substring(0)
-                    // keeps the whole line.
-                    globals.TargetArchives.Add(iniAllArchives.Substring((iniAllArchives.IndexOf("=")) + 1));
+                    while (line != null && readData != line);
+                    // The list is cleared only after the header line has been searched for. If reading
+                    // fails before that, the previous list stays.
+                    globals.TargetArchives.Clear();
+                    while (true)
+                    {
+                        string iniAllArchives = logReader.ReadLine();
+                        if (string.IsNullOrEmpty(iniAllArchives))
+                        {
+                            break;
+                        }
+                        // Each entry keeps the text after its first '='. "Archive1=C:\out\a.sitx"
+                        // gives "C:\out\a.sitx". A line with no '=' gives IndexOf -1, so Substring(0)
+                        // keeps the whole line.
+                        globals.TargetArchives.Add(iniAllArchives.Substring((iniAllArchives.IndexOf("=")) + 1));
+                    }
                 }
             }
             catch (Exception e)
@@ -497,6 +506,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
 		/// <returns>Success/failure </returns>
 		public bool Run(bool moveToBackup, string backupFolderPath)
 		{
+            bool retStatus = true;
             try
             {
                 // Rename is applied before conversion and backup.
@@ -504,13 +514,13 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                 rename.ApplyRename();
                 if (compressionData.Convert)
                 {
-                    ConvertAllDocuments();
+                    retStatus = ConvertAllDocuments();
                     
                     if (compressionData.Resize)
                     {
                         // Resize runs before AddNonConvertedDocs, so only the JPEG copies are
                         // resized, never the original files added afterwards.
-                        ResizeAllDocuments();
+                        retStatus &= ResizeAllDocuments();
                     }
                     // Adds the selected files whose source was not converted, so a failed
                     // conversion still sends the original file.
@@ -594,15 +604,20 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                 // code.
                 if (CreateINIFile() && InvokeHelperApplication())
                 {
-                    GetAllTargetArchives();
+                    retStatus &= GetAllTargetArchives();
+                }
+                else
+                {
+                    retStatus = false;
                 }
             }
             catch (Exception e)
             {
+                retStatus = false;
                 GlobalDS.DebugException(e);
             }
-            // Always returns true. Failures anywhere in Run only reach GlobalDS.DebugException.
-            return true;
+            // False when a conversion, the INI, the helper's launch or its archive list failed.
+            return retStatus;
 		}
     }
 }

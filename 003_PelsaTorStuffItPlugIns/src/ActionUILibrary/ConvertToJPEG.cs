@@ -58,11 +58,13 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             {
                 if (files != null && Destination != null)
                 {
-                    foreach (string file in files)
+                    for (int i = 0; i < files.Length; i++)
                     {
                         // A failed file does not stop the loop, so the remaining files are still
-                        // converted and the result only records that at least one failed.
-                        if (!this.ConvertFile(file, Destination))
+                        // converted and the result only records that at least one failed. Each
+                        // file's index is appended to Destination's name, so no JPEG overwrites
+                        // another.
+                        if (!this.ConvertFile(files[i], String.Format("{0}_{1}{2}", System.IO.Path.ChangeExtension(Destination, null), i, System.IO.Path.GetExtension(Destination))))
                             result = false;
                     }
                 }

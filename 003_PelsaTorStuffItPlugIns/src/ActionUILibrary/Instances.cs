@@ -389,11 +389,11 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
 		{
 			get
 			{
-				// The instance is created once and reused. A failed attach is not retried, because
-				// the instance is kept even when the application is null.
+				// The instance is created once and reused once it holds an application. A failed
+				// attach is tried again on the next access.
 				lock ("ExcelInstance")
 				{
-					if (instance == null)
+					if (instance == null || instance.excelApplication == null)
 					{
 						instance = new ExcelApp();
 					}
@@ -518,7 +518,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
 						// extension.
 						object fileName = Path.Combine(GlobalDS.TemporaryFolder, index.ToString());
 						docRef.SaveAs(fileName, missing, missing, missing, missing, missing,
-							StuffItActionUI.Excel.Interop.XlSaveAsAccessMode.xlShared, missing, missing, missing, missing, missing);
+							StuffItActionUI.Excel.Interop.XlSaveAsAccessMode.xlNoChange, missing, missing, missing, missing, missing);
 					}
 					
 					// FullName is read after SaveAs, so it reflects the new location. If there is
@@ -560,7 +560,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
 						// absolute newName would replace the temporary folder path entirely.
 						object fileName = Path.Combine(GlobalDS.TemporaryFolder, newName);
 						docRef.SaveAs(fileName, missing, missing, missing, missing, missing,
-							StuffItActionUI.Excel.Interop.XlSaveAsAccessMode.xlShared, missing, missing, missing, missing, missing);
+							StuffItActionUI.Excel.Interop.XlSaveAsAccessMode.xlNoChange, missing, missing, missing, missing, missing);
 					}
 
 					renamedFile = docRef.FullName;

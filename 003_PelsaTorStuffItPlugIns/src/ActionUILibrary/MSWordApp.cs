@@ -30,8 +30,8 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             }
             catch (Exception e)
             {
-                // When no Word instance is available the singleton still exists, and every method
-                // then returns its empty result instead of throwing.
+                // When no Word instance is available the methods return their empty results instead
+                // of throwing, and the next Instance access tries again.
                 wordApplication = null;
                 GlobalDS.DebugException(e);
             }
@@ -48,7 +48,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                 // using the same text.
                 lock ("MSWordInstance")
                 {
-                    if (instance == null)
+                    if (instance == null || instance.wordApplication == null)
                         instance = new MSWordApp();
                 }
                 return instance;
@@ -207,12 +207,12 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             return oldName;
         }
 
-        public static Control GetApplicationWindow()
+        public static IntPtr GetApplicationWindow()
         {
             Process[] procs = Process.GetProcessesByName(ApplicationSettingsManager.WordExeName);
-            // This throws if no process with the Word executable name is running, and it returns
-            // null when the window is not a control of this process.
-            return Control.FromHandle(procs[0].MainWindowHandle);
+            // The handle of Word's main window, which is no Windows Forms control of this process;
+            // IntPtr.Zero when no process with the Word executable name is running.
+            return procs.Length > 0 ? procs[0].MainWindowHandle : IntPtr.Zero;
         }
     }
 }

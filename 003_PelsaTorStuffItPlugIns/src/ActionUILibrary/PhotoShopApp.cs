@@ -184,7 +184,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
         /// </summary>
         public bool OpenDocument(string docName)
         {
-            bool openedSuccessfully = true;
+            bool openedSuccessfully = false;
 
             try
             {
@@ -348,12 +348,12 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
         }
 
         /// <summary>
-        /// Returns a control for Photoshop's main window; the first matching process is used.
+        /// Returns the handle of Photoshop's main window; the first matching process is used.
         /// </summary>
-        public static Control GetApplicationWindow()
+        public static IntPtr GetApplicationWindow()
         {
             
-            Control control = null;
+            IntPtr control = IntPtr.Zero;
             try
             {
                 Process[] procs = Process.GetProcessesByName(ApplicationSettingsManager.PhotoshopExeName);
@@ -363,13 +363,15 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                     {
                         // The PID is stored so that message boxes can be parented to Photoshop.
                         GlobalDS.PhotoshopPID = procs[0].Id;
-                        control = Control.FromHandle(procs[0].MainWindowHandle);
+                        control = procs[0].MainWindowHandle;
                     }
                     else
                         System.Windows.Forms.MessageBox.Show
                         (LanguageResources.Messages.CanNotFindPSExe,
                         LanguageResources.Messages.ApplicationName
                         );
+                    foreach (Process proc in procs)
+                        proc.Dispose();
                 }
             }
             catch (Exception ex)

@@ -68,7 +68,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             {
                 lock ("PowerPointInstance")
                 {
-                    if (instance == null)
+                    if (instance == null || instance.powerPointApplication == null)
                         instance = new PowerPointApp();
                 }
                 return instance;
@@ -245,12 +245,13 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
         }
 
         /// <summary>
-        /// Returns a control for the main window of the first PowerPoint process.
+        /// Returns the handle of the main window of the first PowerPoint process, or IntPtr.Zero
+        /// when none runs.
         /// </summary>
-        public static Control GetApplicationWindow()
+        public static IntPtr GetApplicationWindow()
         {
             Process[] procs = Process.GetProcessesByName(ApplicationSettingsManager.PowerPointExeName);
-            return Control.FromHandle(procs[0].MainWindowHandle);
+            return procs.Length > 0 ? procs[0].MainWindowHandle : IntPtr.Zero;
         }
 
 

@@ -149,29 +149,27 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                     signature = objoptionsData.Signature;
                 }
                 AnonymousMailClass EmailClient = new AnonymousMail.AnonymousMailClass( toAddress, ccAddress, bccAddress, ccAddress, LanguageResources.Messages.EmailSubject, globals.TargetArchives, toAddress, signature);
-                if (EmailClient.SendMail())
+                isSuccess = EmailClient.SendMail();
+                // The temp folder is removed whether or not SendMail succeeded. A failed
+                // delete is logged and does not change the result.
+                if (tempSendArchiveFolder != null)
                 {
-                    // The temp folder is removed only when SendMail reports success. A failed
-                    // delete is logged and does not change the result.
-                    if (tempSendArchiveFolder != null)
+                    try
                     {
-                        try
+                        if (Directory.Exists(tempSendArchiveFolder))
                         {
-                            if (Directory.Exists(tempSendArchiveFolder))
-                            {
-                                Directory.Delete(tempSendArchiveFolder, true);
-                            }
+                            Directory.Delete(tempSendArchiveFolder, true);
+                        }
 
-                        }
-                        catch (Exception ex)
-                        {
-                            GlobalDS.DebugException(ex);
-                        }
+                    }
+                    catch (Exception ex)
+                    {
+                        GlobalDS.DebugException(ex);
                     }
                 }
 
-                // This runs whether or not the mail was sent.
-                if (!objoptionsData.KeepArchiveAfterSend)
+                // Archives that were not sent are kept.
+                if (isSuccess && !objoptionsData.KeepArchiveAfterSend)
                 {
                     // The list includes the checksum file added above, if there is one.
                     foreach (string targetArchive in globals.TargetArchives)

@@ -93,10 +93,11 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS3
 
                 if (files != null && Destination != null)
                 {
-                    // Every file is saved to the same Destination. One failure makes the result
-                    // false but does not stop the remaining files.
-                    foreach (string file in files)
-                        if (!ConvertFile(file, Destination))
+                    // Each file gets its own JPEG: its index is appended to Destination's name, so
+                    // C:\out\pic.jpg gives C:\out\pic_0.jpg, C:\out\pic_1.jpg, ... One failure makes
+                    // the result false but does not stop the remaining files.
+                    for (int i = 0; i < files.Length; i++)
+                        if (!ConvertFile(files[i], String.Format("{0}_{1}{2}", System.IO.Path.ChangeExtension(Destination, null), i, System.IO.Path.GetExtension(Destination))))
                             converted = false;
                 }
             }

@@ -313,9 +313,9 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS3
         /// Gets the window in which the application exists
         /// </summary>
         /// <returns></returns>
-        public static Control GetApplicationWindow()
+        public static IntPtr GetApplicationWindow()
         {
-            Control sw = null;
+            IntPtr sw = IntPtr.Zero;
             try
             {
                 // Takes the first matching process only.
@@ -325,15 +325,16 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS3
                     if (p.Length > 0)
                     {
                         GlobalDS.PhotoshopPID = p[0].Id;
-                        // Returns null when the handle does not belong to a Windows Forms control
-                        // here.
-                        sw = Control.FromHandle(p[0].MainWindowHandle);
+                        // The handle of Photoshop's main window, which belongs to another process.
+                        sw = p[0].MainWindowHandle;
                     }
                     else
                     {
-                        // No running Photoshop process was found, and null is returned.
+                        // No running Photoshop process was found, and IntPtr.Zero is returned.
                         MessageBox.Show(ActionUILibrary.LanguageResources.Messages.CanNotFindPSExe, ActionUILibrary.LanguageResources.Messages.ApplicationName);
                     }
+                    foreach (Process proc in p)
+                        proc.Dispose();
                 }
             }
             catch (Exception excep)

@@ -322,9 +322,9 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS4
         /// Gets the window in which the application exists
         /// </summary>
         /// <returns></returns>
-        public static Control GetApplicationWindow()
+        public static IntPtr GetApplicationWindow()
         {
-            Control sw = null;
+            IntPtr sw = IntPtr.Zero;
             try
             {
                 // If several Photoshop processes run, only the first one returned is used.
@@ -334,16 +334,17 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS4
                     if (p.Length > 0)
                     {
                         GlobalDS.PhotoshopPID = p[0].Id;
-                        // Control.FromHandle returns null for a window that is not a Windows Forms
-                        // control of this process.
-                        sw = Control.FromHandle(p[0].MainWindowHandle);
+                        // The handle of Photoshop's main window, which belongs to another process.
+                        sw = p[0].MainWindowHandle;
                     }
                     else
                     {
                         // Shown when no process with the configured name is running. The method
-                        // then returns null.
+                        // then returns IntPtr.Zero.
                         MessageBox.Show(ActionUILibrary.LanguageResources.Messages.CanNotFindPSExe, ActionUILibrary.LanguageResources.Messages.ApplicationName);
                     }
+                    foreach (Process proc in p)
+                        proc.Dispose();
                 }
             }
             catch (Exception excep)

@@ -12,19 +12,22 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary.Configuration
     {
         public static bool SaveConfiguration(Type objectType, object objectData, string xmlFile)
         {
+            bool saved = true;
             try
             {
-                StreamWriter writer = new StreamWriter(xmlFile);
-                XmlSerializer serializer = new XmlSerializer(objectType);
-                serializer.Serialize(writer, objectData);
-                writer.Close();
+                using (StreamWriter writer = new StreamWriter(xmlFile))
+                {
+                    XmlSerializer serializer = new XmlSerializer(objectType);
+                    serializer.Serialize(writer, objectData);
+                }
             }
             catch (Exception ex)
             {
-                // Exceptions are logged and not rethrown to the caller.
+                // Exceptions are logged and not rethrown to the caller, who gets false.
+                saved = false;
                 GlobalDS.DebugException(ex);
             }
-            return true;
+            return saved;
         }
 
         /// <summary>

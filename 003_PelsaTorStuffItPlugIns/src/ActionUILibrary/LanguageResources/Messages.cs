@@ -70,12 +70,12 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary.LanguageResources
                 GlobalDS.DebugException(e);
             }
 
-            // Defaults are applied only when the file is missing or reading throws, and then they
-            // overwrite every value that was read before the failure.
+            // Defaults come first, so a key that the file lacks keeps its default. When the file
+            // is missing or reading throws, they overwrite every value that was read before the
+            // failure.
+            InitializeMessagesToDefault();
             if ((reader == null) || (!ReadMessages()))
             {
-                // The defaults do not set applicationName, so ApplicationName stays null whenever
-                // the resource file cannot be used.
                 InitializeMessagesToDefault();
             }
 
@@ -399,7 +399,8 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary.LanguageResources
         /// </summary>
         private void InitializeMessagesToDefault()
         {
-            // These English texts apply only when the resource file could not be read.
+            // These English texts apply where the resource file could not be read or lacks a key.
+            applicationName = ApplicationSettingsManager.ApplicationName;
             canNotFindPSExe = "Can not find Process Photoshop.exe";
             debugFailed = "Error! Debug Logging Failed!";
             unKnownError = "Unknown Error!";
@@ -446,7 +447,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary.LanguageResources
                 while (id.MoveNext())
                 {
                     // Keys that are not listed here are ignored, and a key missing from the file
-                    // leaves its field null instead of taking the default.
+                    // leaves its field at the default.
                     switch ((string)id.Key)
                     {
                         case ("CanNotFindPSExe"):

@@ -71,6 +71,12 @@ Public Class ConnectTests
 
         Assert.Throws(Of ArgumentException)(Function() word.CommandBars(BarName))
         Assert.Equal(New String() {"&New", "&Open...", "&Save", "&Print", "", "", "", ""}, Captions(word.CommandBars("Standard")))
+        Assert.True(word.CommandBars("Standard").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub EventLogEntriesAreWrittenUnderTheProductsName()
+        Assert.True(Logger.WriteToEventLog("StuffIt Plugins started"))
     End Sub
 
     <Fact>

@@ -11,7 +11,7 @@ Public Class BrowseFolder
 
     Public Function ShowDialog(ByVal BrowseFolderTitleString As String) As String
         With MyBrowseFolder
-            .Style = FolderBrowserStyles.BrowseForComputer
+            .Style = FolderBrowserStyles.RestrictToFilesystem
             .StartLocation = FolderBrowserFolder.MyComputer
             .Description = BrowseFolderTitleString
             .ShowDialog()

@@ -208,10 +208,11 @@ Public Class Connect
                 End If
                 ' Only the stored value "1" shows the bar; a missing value hides it.
                 ' OnDisconnection writes this value back from the bar's visibility at unload.
+                ' The host's Standard bar, which holds the buttons when integrated, keeps its own.
                 Dim strToolbarVisibility As String = GlobalFunctions.GetRegistryKeyValue("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options", "PluginsVisible")
                 If strToolbarVisibility = "1" Then
                     StandardBarObject.Visible = True
-                Else
+                ElseIf Not GlobalData.ApplicationSettingObject.Integrate Then
                     StandardBarObject.Visible = False
                 End If
 
@@ -236,7 +237,7 @@ Public Class Connect
             Else
                 MessageBox.Show(String.Format("{0} {1}", excep.Message, excep.Source), My.Resources.StuffItResources.Application_Name, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
-            Logger.WriteToErrorLog(excep, Path.Combine("BackUpPath", "StuffitLog.log"))
+            Logger.WriteToErrorLog(excep, Path.Combine(GlobalData.ApplicationSettingObject?.BackUpPath & "", "StuffitLog.log"))
         Finally
             Commandbars = Nothing
             [optional] = Nothing
@@ -341,7 +342,7 @@ Public Class Connect
                     Return PictureConverter.ImageToPictureDisp(My.Resources.StuffItResources.Open_Button)
             End Select
         Catch ex As Exception
-            Logger.WriteToErrorLog(ex, Path.Combine("BackUpPath", "StuffitLog.log"))
+            Logger.WriteToErrorLog(ex, Path.Combine(GlobalData.ApplicationSettingObject?.BackUpPath & "", "StuffitLog.log"))
         End Try
 
     End Function
@@ -528,8 +529,10 @@ Public Class Connect
                 CommandBarObject = GlobalData.ApplicationObject.CommandBars(My.Resources.StuffItResources.TOOL_MENUBAR)
 
                 ' With no +1, the new item takes the position of the built-in Options item and
-                ' pushes that item down, so it appears just above it.
+                ' pushes that item down, so it appears just above it. Without that item, it goes
+                ' at the end of the menu.
                 ButtonIndex = GetIndexOfBuiltOption(My.Resources.StuffItResources.TOOL_MENUBAR, My.Resources.StuffItResources.TOOLS_OPTIONS_CAPTION)
+                If ButtonIndex = 0 Then ButtonIndex = CommandBarObject.Controls.Count + 1
 
                 OptionsMenuButton = CType(CommandBarObject.Controls.Add(Microsoft.Office.Core.MsoControlType.msoControlButton, _
                                                         System.Reflection.Missing.Value, System.Reflection.Missing.Value, ButtonIndex, True), Microsoft.Office.Core.CommandBarButton)
@@ -699,7 +702,7 @@ Public Class Connect
                     End Try
 
                     'set Onaction for the ToolbarButton
-                    .OnAction = "!<StuffItOfficeAddin.Connect>"
+                    .OnAction = "!<StuffItOfficePlugIns.Connect>"
                     'button is visible.
                     .Visible = True
 

@@ -202,7 +202,7 @@ Friend Module Constants
     ''' Alias ends in "A", so the path is passed as an ANSI string. Returns nonzero on success.
     ''' </summary>
     Public Declare Function SetCurrentDirectory Lib "kernel32" Alias "SetCurrentDirectoryA" ( _
-                            ByVal lpPathName As String) As Long
+                            ByVal lpPathName As String) As Integer
 
     ''' <summary>
     ''' Either argument may be Nothing to match any class or title. Returns IntPtr.Zero when no
@@ -218,8 +218,8 @@ Friend Module Constants
     ''' required when the buffer is too small.
     ''' </summary>
     Public Declare Function GetTempPath Lib "kernel32" Alias "GetTempPathA" ( _
-                            ByVal nBufferLength As Long, _
-                            ByVal lpBuffer As String) As Long
+                            ByVal nBufferLength As Integer, _
+                            ByVal lpBuffer As String) As Integer
 
 #End Region
 

@@ -108,6 +108,8 @@ Public Class FolderBrowser
 
     CoTaskMemFree(ReturnPidlIntPtr)
 
+    Marshal.FreeHGlobal(BrowseInfoStructure.lParam)
+
     Return ReturnPathString
 
   End Function

@@ -52,18 +52,21 @@ Friend Module GlobalFunctions
                           ByVal dwData As Integer) As Integer
 
   ''' <summary>
-  ''' Any exception raised by the dialog is swallowed.
+  ''' Any exception raised by the dialog is shown in a message box.
   ''' </summary>
   Public Sub ShowOptionsDialogBox()
 
     Try
 
-      Dim optionsFormObject As New Options()
+      Using optionsFormObject As New Options()
 
-      optionsFormObject.ShowDialog()
+        optionsFormObject.ShowDialog()
+
+      End Using
 
     Catch parentException As Exception
 
+      MessageBox.Show(parentException.Message, My.Resources.StuffItResources.Application_Name, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
     End Try
 

@@ -54,9 +54,9 @@ Imports Microsoft.Win32
 
   Public Shared Function WriteToEventLog(ByVal entry As String) As Boolean
 
-    ' The shorter overloads pass an empty log name and an empty application name down to the full
-    ' overload.
-    Return Logger.WriteToEventLog(entry, 0)
+    ' The shorter overloads pass an informational entry, an empty log name and the product's name
+    ' down to the full overload.
+    Return Logger.WriteToEventLog(entry, System.Diagnostics.EventLogEntryType.Information)
 
   End Function
 
@@ -68,7 +68,7 @@ Imports Microsoft.Win32
 
   Public Shared Function WriteToEventLog(ByVal entry As String, ByVal logName As String, ByVal eventType As System.Diagnostics.EventLogEntryType) As Boolean
 
-    Return Logger.WriteToEventLog(entry, "", logName, eventType)
+    Return Logger.WriteToEventLog(entry, AppNameString, logName, eventType)
 
   End Function
 

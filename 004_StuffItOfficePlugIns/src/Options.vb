@@ -26,10 +26,10 @@ Public Class Options
 
                     Throw New StuffItException(My.Resources.StuffItResources.BACKUP_FOLDER_MESSAGE)
                 Else
-                    ' Dir returns an empty string when nothing matches the trimmed path, which is
-                    ' the only case treated as a missing folder.
+                    ' Dir returns an empty string when nothing matches the trimmed path; it also
+                    ' matches an ordinary file, which is no folder either.
                     mBackupFolderName = Dir(BackupFolderTextBox.Text.Trim, FileAttribute.Directory)
-                    If mBackupFolderName.Equals("") Then
+                    If mBackupFolderName.Equals("") Or Not System.IO.Directory.Exists(BackupFolderTextBox.Text.Trim) Then
                         Dim MissingFolder As String = BackupFolderTextBox.Text
                         BackupFolderTextBox.Text = ""
                         Throw New StuffItException("The folder " & _
@@ -80,7 +80,7 @@ Public Class Options
                 GlobalData.ApplicationSettingObject.EnableBackup = True
                 SetRegistryKeyValue("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options", "EnableBackUp", CStr(GlobalData.ApplicationSettingObject.EnableBackup))
 
-                GlobalData.ApplicationSettingObject.BackUpPath = BackupFolderTextBox.Text
+                GlobalData.ApplicationSettingObject.BackUpPath = BackupFolderTextBox.Text.Trim
                 SetRegistryKeyValue("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options", "BackUpPath", GlobalData.ApplicationSettingObject.BackUpPath)
 
                 GlobalData.ApplicationSettingObject.BackUpPeriod = DaysNumericUpDown.Text

@@ -56,11 +56,13 @@ Public Class ConnectTests
     Public Sub ANewMailGetsTheInsertItem()
         Dim outlook As ApplicationClass = Start()
 
-        outlook.InspectorWindows.NewMail()
+        Dim mail As MailItemClass = outlook.InspectorWindows.NewMail()
+        mail.Display()
 
         Dim insert As CommandBar = CType(outlook.ActiveInspector(), Inspector).CommandBars("Insert")
         Assert.Equal("File as Compressed &Attachment", insert.Controls(2).Caption)
         Assert.Equal("InsertFileMenuTag", insert.Controls(2).Tag)
+        Assert.Single(insert.Controls.Cast(Of CommandBarControl)().Where(Function(c) c.Tag = "InsertFileMenuTag"))
     End Sub
 
     <Fact>
@@ -94,21 +96,25 @@ Public Class ConnectTests
                             window.Close()
                             Return
                         End If
-                        For Each extension As String In New String() {"", "a*b", ".ZIP", "doc"}
+                        For Each extension As String In New String() {"", "a*b", ".ZIP", "doc", "DOC"}
                             window.Controls.Find("ExtensionTextBox", True).Single().Text = extension
                             Click(window, "AddButton")
                         Next
                         Dim list = CType(window.Controls.Find("FileTypeListBox", True).Single(), ListBox)
                         list.SetSelected(list.Items.IndexOf(".rar"), True)
                         Click(window, "RemoveButton")
+                        ' Removed in this dialog, so it may come back.
+                        window.Controls.Find("ExtensionTextBox", True).Single().Text = "rar"
+                        Click(window, "AddButton")
                         Click(window, "OKButton")
                     End Sub)
 
-        Assert.Equal(3, messages.Count)
+        Assert.Equal(4, messages.Count)
         Assert.StartsWith("No File Type was entered", messages(0))
         Assert.StartsWith("Please enter a valid file extension", messages(1))
         Assert.StartsWith("The specified extension already exists", messages(2))
-        Assert.Equal(".doc;.sitx;.zip", Registry.CurrentUser.OpenSubKey("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options").GetValue("Extensions"))
+        Assert.StartsWith("The specified extension already exists", messages(3))
+        Assert.Equal(".doc;.rar;.sitx;.zip", Registry.CurrentUser.OpenSubKey("Software\PelsaTor\StuffIt Plugins for Microsoft Office\Options").GetValue("Extensions"))
     End Sub
 
     <Fact>

@@ -23,6 +23,9 @@ Public Class SendTests
     Public Sub SendingPacksTheAttachmentsIntoOneArchiveInPlaceOfTheOriginals()
         Dim outlook As ApplicationClass = Start("AlwaysCompressFiles", "1", "CompressionMode", "ZIP")
         Dim mail As MailItemClass = MailWith(outlook, "notes.txt", "plan.doc", "old.zip")
+        ' A file left in the copy folder by an earlier message that failed.
+        Directory.CreateDirectory(GlobalData.TEMP_STUFFIT_FILES_PATH)
+        File.WriteAllText(Path.Combine(GlobalData.TEMP_STUFFIT_FILES_PATH, "other.txt"), "Another mail's")
 
         ' The add-in's dialog disables the host's window while it is open, and gives it back when
         ' it closes, also when OK is pressed for the user before it is shown.

@@ -144,7 +144,7 @@ Partial Class CompressAttachments
         'CancelOptionButton1
         '
         Me.CancelOptionButton1.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.CancelOptionButton1.Location = New System.Drawing.Point(242, 108)
+        Me.CancelOptionButton1.Location = New System.Drawing.Point(242, 224)
         Me.CancelOptionButton1.Name = "CancelOptionButton1"
         Me.CancelOptionButton1.Size = New System.Drawing.Size(75, 23)
         Me.CancelOptionButton1.TabIndex = 10

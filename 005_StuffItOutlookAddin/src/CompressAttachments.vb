@@ -124,9 +124,9 @@ Public Class CompressAttachments
                 End If
 
                 If Dir(AttachPathString).Equals("") Then
-                    ' The first attachment found in neither folder ends the loop, so it and every
-                    ' later attachment are left out of the list.
-                    Exit For
+                    ' An attachment found in neither folder is left out of the list; the later
+                    ' ones are still listed.
+                    Continue For
                 End If
 
                 If InStr(1, strExtension, ".", CompareMethod.Text).Equals(0) Then

@@ -104,7 +104,7 @@ Partial Public Class Connect : Implements Extensibility.IDTExtensibility2
                 Dim deleteOldMenu As String = "Yes"
                 deleteOldMenu = InsertFileMenuButton.Caption
 
-                If (deleteOldMenu.Equals("Yes")) Then
+                If (deleteOldMenu.Equals(CaptionName)) Then
                     'Delete the menu as it is part of the older version
                     OutlookInspectorObject.CommandBars.Item("Insert").Controls.Item(CaptionName).Delete()
                 End If
@@ -112,7 +112,8 @@ Partial Public Class Connect : Implements Extensibility.IDTExtensibility2
                 'Do Nothing
             End Try
             ' Temporary:=True means Office does not keep the button after the host closes.
-            ' Before:=2 places it second in the Insert menu. A new button is added on every Open.
+            ' Before:=2 places it second in the Insert menu. A new button is added on every Open,
+            ' in place of the one deleted above.
             InsertFileMenuButton = CType(InsertCommandBarObject.Controls.Add(Type:=Microsoft.Office.Core.MsoControlType.msoControlButton, Before:=2, Temporary:=True), Microsoft.Office.Core.CommandBarButton)
             'Set the Caption of this New Button to the Caption Name
             InsertFileMenuButton.Caption = CaptionName
@@ -233,6 +234,7 @@ Partial Public Class Connect : Implements Extensibility.IDTExtensibility2
             End If
             'Catch exceptions as they occur
         Catch ExceptionObject As Exception
+            MsgBox(ExceptionObject.Message, MsgBoxStyle.Critical, Constants.AppNameString)
             'Deallocate all reference objects 
         Finally
             FileSystemObject = Nothing
@@ -286,10 +288,10 @@ Partial Public Class Connect : Implements Extensibility.IDTExtensibility2
             '
             If (InStr(OSNameString, WINDOWS_VISTA, CompareMethod.Text)) > 0 Then
                 ' Example: "Windows Vista Business" gives Documents\StuffItFiles. Every other
-                ' product name uses the fixed Windows\Temp path.
+                ' product name uses the system's temporary folder.
                 TEMP_STUFFIT_FILES_PATH = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\StuffItFiles"
             Else
-                TEMP_STUFFIT_FILES_PATH = "C:\Windows\Temp\StuffItFiles"
+                TEMP_STUFFIT_FILES_PATH = GetTempDir() & "StuffItFiles"
             End If
 
         Catch exceptionObject As Exception

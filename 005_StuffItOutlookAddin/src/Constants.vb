@@ -43,7 +43,7 @@ Module Constants
     ''' ANSI entry point: the API writes into lpBuffer, so the caller must pass a string already at
     ''' least nBufferLength characters long.
     ''' </summary>
-    Public Declare Function GetTempPath Lib "kernel32" Alias "GetTempPathA" (ByVal nBufferLength As Long, ByVal lpBuffer As String) As Long
+    Public Declare Function GetTempPath Lib "kernel32" Alias "GetTempPathA" (ByVal nBufferLength As Integer, ByVal lpBuffer As String) As Integer
     Public Declare Auto Function SHGetFileInfo Lib "shell32.dll" (ByVal pszPath As String, ByVal dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, ByVal cbFileInfo As Integer, ByVal uFlags As Integer) As IntPtr
     ''' <summary>
     ''' CharSet.Auto must match the Auto declaration of SHGetFileInfo, so the string fields are

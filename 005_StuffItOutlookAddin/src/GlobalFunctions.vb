@@ -102,11 +102,11 @@ Friend Module GlobalFunctions
 
     'Gets the system temp directory
     Public Function GetTempDir() As String
-        ' Both results end in a backslash; callers append "StuffItOL" without a separator.
+        ' Both results end in a separator; callers append "StuffItOL" without one.
         If GlobalData.OSNameString.ToUpper.Contains("WINDOWS VISTA") Then
             Return My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\"
         Else
-            Return "C:\Windows\Temp\"
+            Return Path.GetTempPath()
         End If
     End Function
 

@@ -110,7 +110,8 @@ Public Class MailItemHandler
                 Throw New StuffItException("No attachments are present to compress")
             End If
 
-            'Ensure the temporal directory exist
+            'Ensure the temporal directory exist, without files left there by an earlier message
+            If Directory.Exists(GlobalData.TEMP_STUFFIT_FILES_PATH) Then Directory.Delete(GlobalData.TEMP_STUFFIT_FILES_PATH, True)
             Directory.CreateDirectory(GlobalData.TEMP_STUFFIT_FILES_PATH)
             'Loop through the collection for each selected attachment file name.
             For I = 1 To GlobalData.AttachmentsCollection.Count
@@ -399,8 +400,8 @@ Public Class MailItemHandler
             'Initialize objects
             MailItemObect = GlobalData.OutlookApplicationObject.ActiveInspector.CurrentItem
             AttachmentsObect = MailItemObect.Attachments
-            'Enumerate attachments
-            For I = 1 To AttachmentsObect.Count
+            'Enumerate attachments, from the last, so that a deletion moves none still to come
+            For I = AttachmentsObect.Count To 1 Step -1
                 AttachmentObect = AttachmentsObect.Item(I)
                 FileNameString = ReplaceSpecialCharactersInFileName(AttachmentObect.FileName)
                 'Ensure file exists

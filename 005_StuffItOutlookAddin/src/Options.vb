@@ -187,8 +187,9 @@ Public Class Options
 
             'Enable/Disable controls
 
-            Me.CompressCheckBox_CheckedChanged(sender, e)
+            ' The password check box first, so that compression switched off has the last word.
             Me.PasswordCheckBox_CheckedChanged(sender, e)
+            Me.CompressCheckBox_CheckedChanged(sender, e)
 
             'Populate extension List
             Me.PopulateExtensionList(GlobalData.ApplicationSettingObject.Extensions)
@@ -260,9 +261,8 @@ Public Class Options
         Dim InvalidCharacterArray As Array
 
         Try
-            ' The semicolon separates the list here and in the stored setting, so it cannot be one
-            ' of the checked characters.
-            InvalidCharacterArray = "*;\;/;:;?;<;>;|".Split(New Char() {";"c}, 10)
+            ' The semicolon separates the stored setting, so it is refused too, as is the quote.
+            InvalidCharacterArray = "*,\,/,:,?,<,>,|,"",;".Split(New Char() {","c}, 10)
 
             ' A trimmed length of 1 means only the dot is left, e.g. input "." or " ", so it is
             ' rejected.
@@ -292,7 +292,7 @@ Public Class Options
         Dim ExtensionArray As Array
 
         Try
-            ExtensionArray = GlobalData.ApplicationSettingObject.Extensions.Split(";"c)
+            ExtensionArray = New ArrayList(Me.FileTypeListBox.Items).ToArray()
 
             For CountInteger = 0 To UBound(ExtensionArray, 1)
                 If ExtensionArray(CountInteger).ToUpper.Equals(FileExtensionString.ToUpper) Then

@@ -24,6 +24,8 @@ Module DeleteToolBar
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "StuffIt Plugins for Microsoft Office")
         Finally
+            ' Also closes the key when the conversion above threw before its own Close.
+            If objSubKey IsNot Nothing Then objSubKey.Close()
             objSubKey = Nothing
         End Try
 

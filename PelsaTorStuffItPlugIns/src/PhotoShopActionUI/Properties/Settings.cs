@@ -1,0 +1,15 @@
+namespace PelsaTor.StuffItPlugIns.PhotoShopActionUI.Properties {
+    
+    
+    internal sealed partial class Settings {
+        
+        public Settings() {
+        }
+        
+        private void SettingChangingEventHandler(object sender, System.Configuration.SettingChangingEventArgs e) {
+        }
+        
+        private void SettingsSavingEventHandler(object sender, System.ComponentModel.CancelEventArgs e) {
+        }
+    }
+}

@@ -671,9 +671,8 @@ Public Class Connect
         Dim ImageData As Image
         Try
             Try
-                ' Type 1 is MsoControlType.msoControlButton. Buttons appear on the bar in the
-                ' order this method is called.
-                CommandButton = CType(CommandBarObject.Controls.Add(Type:=1), Microsoft.Office.Core.CommandBarButton)
+                ' Buttons appear on the bar in the order this method is called.
+                CommandButton = CType(CommandBarObject.Controls.Add(Type:=Microsoft.Office.Core.MsoControlType.msoControlButton), Microsoft.Office.Core.CommandBarButton)
 
                 With CommandButton
 

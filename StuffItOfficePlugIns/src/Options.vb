@@ -193,7 +193,7 @@ Public Class Options
                 ' A stored period of 0 is shown as 92 days. This default reaches the registry only
                 ' if the user presses OK with backup enabled.
                 If GlobalData.ApplicationSettingObject.BackUpPeriod.Equals(0) Then
-                    DaysNumericUpDown.Text = CStr(92)
+                    DaysNumericUpDown.Text = CStr(BACK_PERIOD)
                     GlobalData.ApplicationSettingObject.BackUpPeriod = DaysNumericUpDown.Text
                 Else
                     DaysNumericUpDown.Text = GlobalData.ApplicationSettingObject.BackUpPeriod

@@ -175,9 +175,9 @@ Public Class CompressAttachments
             ' SHFILEINFO structure.
             FileInfo.szDisplayName = New String(Chr(0), 260)
             FileInfo.szTypeName = New String(Chr(0), 80)
-            ' Flag 1024 is SHGFI_TYPENAME, which asks only for the type name, e.g. "Text
-            ' Document". A nonzero return means success.
-            fResult = SHGetFileInfo(FilePathString, 0, FileInfo, Marshal.SizeOf(FileInfo), 1024)
+            ' SHGFI_TYPENAME asks only for the type name, e.g. "Text Document". A nonzero return
+            ' means success.
+            fResult = SHGetFileInfo(FilePathString, 0, FileInfo, Marshal.SizeOf(FileInfo), SHGFI_TYPENAME)
             If fResult.ToInt32() <> 0 Then
                 Return FileInfo.szTypeName
             End If
@@ -299,12 +299,11 @@ Public Class CompressAttachments
 
             nCompressReturn = MailItemHandlerObject.CompressAttachments()
 
-            ' The return code is compared as text against numbers. 0 and any code other than 102
-            ' close the dialog.
-            If Convert.ToString(nCompressReturn) = 0 Then
+            ' SUCCESS and any code other than ATTACHMENTS_ARE_OPEN close the dialog.
+            If nCompressReturn = SUCCESS Then
                 'Close the form
                 Me.Close()
-            ElseIf Convert.ToString(nCompressReturn) = 102 Then ' for open attachments compression
+            ElseIf nCompressReturn = ATTACHMENTS_ARE_OPEN Then
                 ' The dialog stays open with the settings already saved, so the user can close the
                 ' attachments and press OK again.
                 MsgBox("One or more attachments are open." & vbCrLf & "Please close the attachments and proceed.", MsgBoxStyle.Information, "StuffIt Plugins for Microsoft Office")

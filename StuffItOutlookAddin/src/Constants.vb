@@ -38,7 +38,7 @@ Module Constants
     Public Const SITX As String = "SITX"
 
     'Win32 API
-    Public Const SHGFI_TYPENAME As Long = &H400 Or 0 Or 0 Or 0
+    Public Const SHGFI_TYPENAME As Long = &H400
     ''' <summary>
     ''' ANSI entry point: the API writes into lpBuffer, so the caller must pass a string already at
     ''' least nBufferLength characters long.

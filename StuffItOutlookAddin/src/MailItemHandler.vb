@@ -89,7 +89,7 @@ Public Class MailItemHandler
 
             'Check whether an attachment is open.
             If AreAttachmentsOpen().Equals(True) Then
-                CompressAttachments = 102
+                CompressAttachments = ATTACHMENTS_ARE_OPEN
                 Throw New StuffItException("Attachments are already opened")
             End If
 
@@ -269,11 +269,11 @@ Public Class MailItemHandler
                 RemoveUncompressedAttachments()
             End If
             'Return result to caller
-            Return 0
+            Return SUCCESS
         Catch ex As Exception
             ' Every exception, including the two raised above, lands here, so each failure path
-            ' returns 1 and only the normal path returns 0.
-            CompressAttachments = 1
+            ' returns FAILURE and only the normal path returns SUCCESS.
+            CompressAttachments = FAILURE
             ' Exceptions whose Source is "StuffItOutlookAddin" are not shown to the user.
             If Not ex.Source.Equals("StuffItOutlookAddin") Then
                 MsgBox(ex.Message, MsgBoxStyle.Critical, "StuffIt Plugins for Microsoft Office")

@@ -90,9 +90,8 @@ namespace HelperWrapper
 			// empty string. Swapping the two lines would discard the constructor argument.
 			InitRefernceObjects();
 			_iniFileName = iniFileName;
-			String addFile = "";
-			// addFile is a String, so this creates a string array with 256 slots.
-			iniFilesArray = Array.CreateInstance(addFile.GetType(), 256);
+			// A string array with 256 slots.
+			iniFilesArray = Array.CreateInstance(typeof(String), 256);
 			iniFilesCount = 0;
     }
 		private void pd() {}

@@ -244,7 +244,6 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
         private void ReadLogFile(string iniFileName, int exitCode)
         {
             string logFile = string.Empty;
-            string getState = ".log";
             string logPath = string.Empty;
             string folder = string.Empty;
             string logFileData = string.Empty;
@@ -271,7 +270,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                 logPath = Path.Combine(logPath, "Logs");
                 // The helper's log is read from LocalApplicationData\PelsaTor\Logs. A LogFile
                 // value of "run1" gives ...\PelsaTor\Logs\run1.log.
-                logFile = logFile + getState;
+                logFile = logFile + ".log";
                 fullLogFilePath = Path.Combine(logPath, logFile);
 
                 using (StreamReader logReader = new StreamReader(fullLogFilePath))
@@ -461,33 +460,33 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             bool retStatus = true;
             try
             {
-                using (TextReader logReader = new StreamReader(iniFileName))
+                using (TextReader iniReader = new StreamReader(iniFileName))
                 {
-                    string readData;
+                    string archiveFieldName;
                     string line;
-                    readData = ApplicationSettingsManager.IniArchiveFieldName;
+                    archiveFieldName = ApplicationSettingsManager.IniArchiveFieldName;
                     // Skips lines until one equals IniArchiveFieldName exactly. The archive entries
                     // are the lines that follow it, up to the first empty line or end of file. A file
                     // without that line ends the search at its end, and the list comes out empty.
                     do
                     {
-                        line = logReader.ReadLine();
+                        line = iniReader.ReadLine();
                     }
-                    while (line != null && readData != line);
+                    while (line != null && archiveFieldName != line);
                     // The list is cleared only after the header line has been searched for. If reading
                     // fails before that, the previous list stays.
                     globals.TargetArchives.Clear();
                     while (true)
                     {
-                        string iniAllArchives = logReader.ReadLine();
-                        if (string.IsNullOrEmpty(iniAllArchives))
+                        string archiveEntry = iniReader.ReadLine();
+                        if (string.IsNullOrEmpty(archiveEntry))
                         {
                             break;
                         }
                         // Each entry keeps the text after its first '='. "Archive1=C:\out\a.sitx"
                         // gives "C:\out\a.sitx". A line with no '=' gives IndexOf -1, so Substring(0)
                         // keeps the whole line.
-                        globals.TargetArchives.Add(iniAllArchives.Substring((iniAllArchives.IndexOf("=")) + 1));
+                        globals.TargetArchives.Add(archiveEntry.Substring((archiveEntry.IndexOf("=")) + 1));
                     }
                 }
             }

@@ -140,7 +140,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
 
         public string RenameDocument(string unSaved, int index)
         {
-            string oldName = String.Empty;
+            string renamedFile = String.Empty;
             object missing = Missing.Value;
             try
             {
@@ -159,9 +159,8 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                                        ref missing, ref missing);
 
                             // FullName is read after SaveAs, so the value returned is the new path
-                            // in the temporary folder, despite the variable name; it is empty if
-                            // nothing matched.
-                            oldName = doc.FullName;
+                            // in the temporary folder; it is empty if nothing matched.
+                            renamedFile = doc.FullName;
                             break;
                         }
                     }
@@ -171,12 +170,12 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             {
                 GlobalDS.DebugException(e);
             }
-            return oldName;
+            return renamedFile;
         }
 
         public string RenameDocument(string unSaved, string newName)
         {
-            string oldName = String.Empty;
+            string renamedFile = String.Empty;
             object missing = Missing.Value;
             try
             {
@@ -194,7 +193,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
 
                             // As in the other overload, this is the path after the save, or empty
                             // when no document matched.
-                            oldName = doc.FullName;
+                            renamedFile = doc.FullName;
                             break;
                         }
                     }
@@ -204,7 +203,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             {
                 GlobalDS.DebugException(e);
             }
-            return oldName;
+            return renamedFile;
         }
 
         public static IntPtr GetApplicationWindow()

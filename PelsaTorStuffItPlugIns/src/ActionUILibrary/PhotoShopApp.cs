@@ -255,7 +255,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             // or the reopen failed.
             string fileName = string.Empty;
             object missing = System.Reflection.Missing.Value;
-            bool alphachannel = false;
+            bool asCopy = false;
             try
             {
                 if (unSaved != null && PhotoShopApplication != null && PhotoShopApplication.Documents != null)
@@ -270,9 +270,9 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                             string psdFileName = System.IO.Path.Combine(GlobalDS.TemporaryFolder,
                                 string.Format("{0}.psd", index));
 
-                            // alphachannel is false in this overload, so alpha channels are left
-                            // out of the PSD.
-                            doc.SaveAs(psdFileName, null, alphachannel,
+                            // asCopy is false in this overload, so the document itself is saved
+                            // as the PSD.
+                            doc.SaveAs(psdFileName, null, asCopy,
                                 PhotoshopCS2.Interop.PsExtensionType.psLowerCase);
                             // The original is closed without saving, then the copy in the temp
                             // folder is opened in its place, so the user keeps working on the temp
@@ -311,8 +311,8 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             if (!string.IsNullOrEmpty(unSaved) && !string.IsNullOrEmpty(newName))
             {
                 object missing = System.Reflection.Missing.Value;
-                // Unlike the index overload, this one keeps alpha channels in the saved PSD.
-                bool alphachannel = true;
+                // Unlike the index overload, this one saves the PSD as a copy.
+                bool asCopy = true;
                 try
                 {
                     Documents docs = PhotoShopApplication.Documents;
@@ -325,7 +325,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                             PhotoShopApplication.ActiveDocument = doc;
                             string psdFileName = System.IO.Path.Combine(GlobalDS.TemporaryFolder,
                                 string.Format("{0}.psd", newName));
-                            doc.SaveAs(psdFileName, null, alphachannel,
+                            doc.SaveAs(psdFileName, null, asCopy,
                                 PhotoshopCS2.Interop.PsExtensionType.psLowerCase);
                             doc.Close(PhotoshopCS2.Interop.PsSaveOptions.psDoNotSaveChanges);
                             if (PhotoShopApplication.Open(psdFileName, missing) != null)
@@ -353,7 +353,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
         public static IntPtr GetApplicationWindow()
         {
             
-            IntPtr control = IntPtr.Zero;
+            IntPtr handle = IntPtr.Zero;
             try
             {
                 Process[] procs = Process.GetProcessesByName(ApplicationSettingsManager.PhotoshopExeName);
@@ -363,7 +363,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                     {
                         // The PID is stored so that message boxes can be parented to Photoshop.
                         GlobalDS.PhotoshopPID = procs[0].Id;
-                        control = procs[0].MainWindowHandle;
+                        handle = procs[0].MainWindowHandle;
                     }
                     else
                         System.Windows.Forms.MessageBox.Show
@@ -379,7 +379,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                 GlobalDS.DebugException(ex);
             }
 
-            return control;
+            return handle;
 
         }
 

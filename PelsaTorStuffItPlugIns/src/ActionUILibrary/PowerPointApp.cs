@@ -114,7 +114,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
         public bool OpenDocument(string docName)
         {
             // The second argument of Open is ReadOnly, so msoFalse opens the file for editing.
-            MsoTriState missing = MsoTriState.msoFalse;
+            MsoTriState readOnly = MsoTriState.msoFalse;
             bool openedSuccessfully = false;
             try
             {
@@ -123,7 +123,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                     powerPointApplication.Visible = MsoTriState.msoTrue;
                     // The arguments that follow are Untitled = false and WithWindow = true, so the
                     // presentation opens under its own name in a window.
-                    if (powerPointApplication.Presentations.Open(docName, missing, MsoTriState.msoFalse, MsoTriState.msoTrue) != null)
+                    if (powerPointApplication.Presentations.Open(docName, readOnly, MsoTriState.msoFalse, MsoTriState.msoTrue) != null)
                     {
                         openedSuccessfully = true;
                     }

@@ -77,9 +77,9 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
             if (PhotoShopApplication == null || string.IsNullOrEmpty(filePath))
                 return false;
 
-            // narrowed records that this method opened the document itself, so only that document
+            // openedHere records that this method opened the document itself, so only that document
             // is closed at the end.
-            bool narrowed = false;
+            bool openedHere = false;
             bool isResized = false;
 
             PhotoshopCS2.Interop.Document doc = null;
@@ -89,7 +89,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                 doc = PhotoShopApp.Instance.GetDocReference(filePath);
                 if (doc == null)
                 {
-                    narrowed = true;
+                    openedHere = true;
                     doc = PhotoShopApplication.Open(filePath, null);
                     
                     if (doc == null)
@@ -147,7 +147,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibrary
                 {
                     // Documents the caller already had open are left open; documents opened here
                     // are closed with changes saved.
-                    if (narrowed)
+                    if (openedHere)
                         doc.Close(StuffItActionUI.PhotoshopCS2.Interop.PsSaveOptions.psSaveChanges);
                 }
             }

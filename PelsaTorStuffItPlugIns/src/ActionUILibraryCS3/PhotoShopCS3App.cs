@@ -236,7 +236,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS3
             // path, or empty on no match or error.
             string saveAs = String.Empty;
             object saveAsParam = Missing.Value;
-            bool val = false;
+            bool asCopy = false;
             try
             {
                 if (this.PhotoShopApplication != null && this.PhotoShopApplication.Documents != null && globals.TemporaryFolder != null && unSaved != null)
@@ -248,7 +248,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS3
                         {
                             PhotoShopApplication.ActiveDocument = doc;
                             saveAs = Path.Combine(globals.TemporaryFolder, String.Format("{0}.psd", index));
-                            doc.SaveAs(saveAs, null, val, PsExtensionType.psLowercase);
+                            doc.SaveAs(saveAs, null, asCopy, PsExtensionType.psLowercase);
                             // After this the original is gone from Photoshop, and only the saved
                             // copy is reopened.
                             doc.Close(PsSaveOptions.psDoNotSaveChanges);
@@ -315,7 +315,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS3
         /// <returns></returns>
         public static IntPtr GetApplicationWindow()
         {
-            IntPtr sw = IntPtr.Zero;
+            IntPtr handle = IntPtr.Zero;
             try
             {
                 // Takes the first matching process only.
@@ -326,7 +326,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS3
                     {
                         GlobalDS.PhotoshopPID = p[0].Id;
                         // The handle of Photoshop's main window, which belongs to another process.
-                        sw = p[0].MainWindowHandle;
+                        handle = p[0].MainWindowHandle;
                     }
                     else
                     {
@@ -341,7 +341,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS3
             {
                 GlobalDS.DebugException(excep);
             }
-            return sw;
+            return handle;
         }
 
         #endregion

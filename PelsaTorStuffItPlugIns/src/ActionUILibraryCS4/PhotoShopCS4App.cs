@@ -242,7 +242,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS4
             // the copy. Returns the new path, or empty if nothing matched or a step failed.
             string saveAs = String.Empty;
             object saveAsParam = Missing.Value;
-            bool val = false;
+            bool asCopy = false;
             try
             {
                 if (this.PhotoShopApplication != null && this.PhotoShopApplication.Documents != null && globals.TemporaryFolder != null && unSaved != null)
@@ -255,7 +255,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS4
                         {
                             PhotoShopApplication.ActiveDocument = doc;
                             saveAs = Path.Combine(globals.TemporaryFolder, String.Format("{0}.psd", index));
-                            doc.SaveAs(saveAs, null, val, PsExtensionType.psLowercase);
+                            doc.SaveAs(saveAs, null, asCopy, PsExtensionType.psLowercase);
                             // The original is closed without saving, so from here on Photoshop
                             // holds only the copy.
                             doc.Close(PsSaveOptions.psDoNotSaveChanges);
@@ -324,7 +324,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS4
         /// <returns></returns>
         public static IntPtr GetApplicationWindow()
         {
-            IntPtr sw = IntPtr.Zero;
+            IntPtr handle = IntPtr.Zero;
             try
             {
                 // If several Photoshop processes run, only the first one returned is used.
@@ -335,7 +335,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS4
                     {
                         GlobalDS.PhotoshopPID = p[0].Id;
                         // The handle of Photoshop's main window, which belongs to another process.
-                        sw = p[0].MainWindowHandle;
+                        handle = p[0].MainWindowHandle;
                     }
                     else
                     {
@@ -351,7 +351,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS4
             {
                 GlobalDS.DebugException(excep);
             }
-            return sw;
+            return handle;
         }
 
         #endregion

@@ -78,9 +78,9 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS4
             if (PhotoShopApplication == null || string.IsNullOrEmpty(filePath))
                 return false;
 
-            // narrowed records that this method opened the document itself, so only that document
+            // openedHere records that this method opened the document itself, so only that document
             // is closed at the end.
-            bool narrowed = false;
+            bool openedHere = false;
             bool isResized = false;
 
             PhotoshopCS4.Interop.Document doc = null;
@@ -90,7 +90,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS4
                 doc = PhotoShopCS4App.Instance.GetDocReference(filePath);
                 if (doc == null)
                 {
-                    narrowed = true;
+                    openedHere = true;
                     doc = PhotoShopApplication.Open(filePath, null, null);
                     
                     if (doc == null)
@@ -148,7 +148,7 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS4
                 {
                     // Documents the caller already had open are left open; documents opened here
                     // are closed with changes saved.
-                    if (narrowed)
+                    if (openedHere)
                         doc.Close(StuffItActionUI.PhotoshopCS4.Interop.PsSaveOptions.psSaveChanges);
                 }
             }

@@ -351,10 +351,8 @@ Public Class Connect
     ''' Method to implement the Onaction for Open.
     ''' </summary>
     Public Sub OpenEvent(ByVal control As IRibbonControl)
-        Dim DialogBoxResult As Boolean = False
-
         'to invoke the Openfunctionality as found in StuffitApi library
-        DialogBoxResult = EntryPoint.OpenCompressedFile(GlobalData.ApplicationObject)
+        EntryPoint.OpenCompressedFile(GlobalData.ApplicationObject)
 
     End Sub
 
@@ -365,7 +363,7 @@ Public Class Connect
         ' Settings are read into a new ApplicationSettings object on each click, not from
         ' GlobalData.ApplicationSettingObject.
         Dim ApplicationSettingObject As New ApplicationSettings()
-        Dim DialogBoxResult As Boolean = EntryPoint.SaveAsCompressedFile(GlobalData.ApplicationObject, ApplicationSettingObject.EnableBackup, ApplicationSettingObject.BackUpPath)
+        EntryPoint.SaveAsCompressedFile(GlobalData.ApplicationObject, ApplicationSettingObject.EnableBackup, ApplicationSettingObject.BackUpPath)
     End Sub
 
     ''' <summary>
@@ -387,10 +385,8 @@ Public Class Connect
     ''' Handles OpenFileCommandButton.Click
     ''' </summary>
     Private Sub OpenFileCommandButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles OpenFileCommandButton.Click
-        Dim DialogBoxResult As Boolean = False
-
         'to invoke the Openfunctionality as found in StuffitApi library
-        DialogBoxResult = EntryPoint.OpenCompressedFile(GlobalData.ApplicationObject)
+        EntryPoint.OpenCompressedFile(GlobalData.ApplicationObject)
 
     End Sub
 
@@ -401,7 +397,7 @@ Public Class Connect
     Private Sub SaveFileCommandButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles SaveFileCommandButton.Click
         Dim ApplicationSettingObject As New ApplicationSettings()
         'to invoke the Save as Compress functionality as found in StuffitApi library
-        Dim DialogBoxResult As Boolean = EntryPoint.SaveAsCompressedFile(GlobalData.ApplicationObject, ApplicationSettingObject.EnableBackup, ApplicationSettingObject.BackUpPath)
+        EntryPoint.SaveAsCompressedFile(GlobalData.ApplicationObject, ApplicationSettingObject.EnableBackup, ApplicationSettingObject.BackUpPath)
 
     End Sub
 

@@ -31,9 +31,9 @@ Friend Module GlobalFunctions
 
       End If
 
-    Catch applicationException As Exception
+    Catch ex As Exception
 
-      MessageBox.Show(applicationException.Message, My.Resources.StuffItResources.Application_Name, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+      MessageBox.Show(ex.Message, My.Resources.StuffItResources.Application_Name, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 
       Return String.Empty
 
@@ -64,9 +64,9 @@ Friend Module GlobalFunctions
 
       End Using
 
-    Catch parentException As Exception
+    Catch ex As Exception
 
-      MessageBox.Show(parentException.Message, My.Resources.StuffItResources.Application_Name, MessageBoxButtons.OK, MessageBoxIcon.Information)
+      MessageBox.Show(ex.Message, My.Resources.StuffItResources.Application_Name, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
     End Try
 
@@ -94,10 +94,10 @@ Friend Module GlobalFunctions
 
       SubKey.Close()
 
-    Catch InvalidShellCommandException As Exception
+    Catch ex As Exception
 
       MessageBox.Show( _
-               InvalidShellCommandException.Message, _
+               ex.Message, _
                My.Resources.StuffItResources.Application_Name, _
                MessageBoxButtons.OK, _
                MessageBoxIcon.Asterisk)
@@ -113,8 +113,6 @@ Friend Module GlobalFunctions
   Public Sub DisplayHelp(ByVal FormControl As Control, _
                          ByVal TargetTopicString As String)
 
-    Dim ReturnValueLong As Long
-
     Dim HelpFilePathString As String = String.Empty
 
     Try
@@ -127,10 +125,10 @@ Friend Module GlobalFunctions
 
         ' "file::topic" opens that topic inside the .chm. Command 0 is HH_DISPLAY_TOPIC. When the
         ' file is missing, nothing happens.
-        ReturnValueLong = HTMLHelp_BaseCall(0, HelpFilePathString & "::" & TargetTopicString, 0, 0)
+        HTMLHelp_BaseCall(0, HelpFilePathString & "::" & TargetTopicString, 0, 0)
 
       End If
-    Catch InvalidOperationException As Exception
+    Catch ex As Exception
 
     End Try
 

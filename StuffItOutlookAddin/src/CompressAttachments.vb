@@ -92,9 +92,6 @@ Public Class CompressAttachments
         Dim i As Integer
         Dim TempDirectoryPathString As String
         Dim NewItem As ListViewItem
-        Dim subItem1 As ListViewItem.ListViewSubItem
-        Dim subItem2 As ListViewItem.ListViewSubItem
-        Dim subItem3 As ListViewItem.ListViewSubItem
 
         ' On an error the message is shown, and rows added before it stay in the list.
         Try
@@ -139,11 +136,6 @@ Public Class CompressAttachments
                 ' starts checked.
                 NewItem = New ListViewItem("")
                 NewItem.Checked = True
-
-                ' -- Create some subitems
-                subItem1 = New ListViewItem.ListViewSubItem(NewItem, "SubItem 1")
-                subItem2 = New ListViewItem.ListViewSubItem(NewItem, "SubItem 2")
-                subItem3 = New ListViewItem.ListViewSubItem(NewItem, "SubItem 3")
 
                 NewItem.SubItems.Add(AttachmentsCollection(i))
                 NewItem.SubItems.Add(GetFileType(AttachPathString))

@@ -101,10 +101,7 @@ Partial Public Class Connect : Implements Extensibility.IDTExtensibility2
                 ' Looking up a control by a caption that does not exist throws. The surrounding
                 ' Try treats that as the normal case.
                 InsertFileMenuButton = CType(OutlookInspectorObject.CommandBars.Item("Insert").Controls.Item(CaptionName), Microsoft.Office.Core.CommandBarButton)
-                Dim deleteOldMenu As String = "Yes"
-                deleteOldMenu = InsertFileMenuButton.Caption
-
-                If (deleteOldMenu.Equals(CaptionName)) Then
+                If (InsertFileMenuButton.Caption.Equals(CaptionName)) Then
                     'Delete the menu as it is part of the older version
                     OutlookInspectorObject.CommandBars.Item("Insert").Controls.Item(CaptionName).Delete()
                 End If

@@ -231,7 +231,6 @@ Friend Module GlobalFunctions
     'Displays help topic for the specified application.
     Public Sub DisplayHelp(ByVal FormControl As Control, ByVal TargetTopicString As String)
         Dim HelpFile As String = String.Empty '.CHM file 
-        Dim TopicResult As Long    'Return value
 
         Try
 
@@ -242,7 +241,7 @@ Friend Module GlobalFunctions
             ' nothing happens without the .chm, and the result is ignored.
             If File.Exists(HelpFile) Then
                 'Show the target topic
-                TopicResult = HTMLHelp_BaseCall(CType(0, IntPtr), CType(HelpFile & "::" & TargetTopicString, String), 0, 0)
+                HTMLHelp_BaseCall(CType(0, IntPtr), HelpFile & "::" & TargetTopicString, 0, 0)
             End If
         Catch ex As Exception
         End Try

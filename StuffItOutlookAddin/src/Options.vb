@@ -137,7 +137,7 @@ Public Class Options
                 Throw New StuffItException("File Extension is invalid")
             End If
 
-            ' Duplicates are matched case-insensitively against the saved Extensions setting.
+            ' Duplicates are matched case-insensitively against the extensions in the list.
             If Me.ExtensionExists(FileExtension).Equals(True) Then
                 MsgBox("The specified extension already exists in the list." & vbNewLine & _
                 "Please enter another file extension.", MsgBoxStyle.Information, "StuffIt Plugins for Microsoft Office")

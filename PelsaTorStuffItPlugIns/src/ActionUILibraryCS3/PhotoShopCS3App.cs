@@ -200,9 +200,8 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS3
                             // already saved are activated and skipped.
                             if (!String.IsNullOrEmpty(doc.FullName) && doc.FullName.Equals(fileName))
                             {
-                                Application tempApp = PhotoShopApplication;
                                 //Bring to front
-                                tempApp.ActiveDocument = doc;
+                                PhotoShopApplication.ActiveDocument = doc;
                                 if (!doc.Saved)
                                 {
                                     doc.Save();//Save

@@ -206,9 +206,8 @@ namespace PelsaTor.StuffItPlugIns.ActionUILibraryCS4
                             // already saved is made active, and the loop goes on.
                             if (!String.IsNullOrEmpty(doc.FullName) && doc.FullName.Equals(fileName))
                             {
-                                Application tempApp = PhotoShopApplication;
                                 //Bring to front
-                                tempApp.ActiveDocument = doc;
+                                PhotoShopApplication.ActiveDocument = doc;
                                 if (!doc.Saved)
                                 {
                                     doc.Save();//Save
